@@ -95,7 +95,7 @@ Public Class ConfigureCSRuEnergy_FileInterface
         Dim tmpDescription() As String = {}
         Dim statusCode As Int32
 
-        statusCode = CSR_USB_Shell.UE_QueryDevice(tmpConnectionString, tmpDescription)
+        CSR_USB_Shell.UE_QueryDevice(tmpConnectionString, tmpDescription)
 
         Me.ComboBox_uEnergy_Transport.Items.Clear()
         Me.ComboBox_uEnergy_Transport.Text = ""

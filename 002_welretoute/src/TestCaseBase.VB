@@ -837,8 +837,8 @@ Public MustInherit Class TestCaseBase
                 System.IO.File.Copy(gsOutputPath & gsDefaultOutCmdFileName, sOutCommandXmlFullName)
 
                 ' Start the explorer.
-                Dim dialog As cOUT_Automation_Explorer_Dialog
-                dialog = New cOUT_Automation_Explorer_Dialog(False, True)
+                Dim dialog As cOUT_Command_Definition_Dialog
+                dialog = New cOUT_Command_Definition_Dialog(False, True)
                 dialog.StartPosition = Windows.Forms.FormStartPosition.CenterScreen
                 dialog.TopLevel = True
                 dialog.ShowInTaskbar = True
@@ -2335,7 +2335,7 @@ Public MustInherit Class TestCaseBase
                             Dim bDone As Boolean
                             If gbSkipCBTReset AndAlso m_LastBT IsNot Nothing Then bDone = True Else bDone = False
                             If (Not bDone) OrElse (Not m_LastBT.CheckConnectStatus) Then
-                                If Not Me.LoadInstrument(InstrumentType.BluetoothTester, InstrumentShortType.BT, BT, j) Then
+                                If Not Me.LoadInstrument(InstrumentType.itBLUETOOTH_TESTER, InstrumentShortType.BT, BT, j) Then
                                     Me.AddReportLogEntry(vbCr & "BT: ERROR: Initialization of Bluetooth Tester: failed", True)
                                     If (MsgBox("BT: ERROR: Initialization of Bluetooth Tester: failed" & vbNewLine & "Continue loading instruments?", CType(MsgBoxStyle.OkCancel + MsgBoxStyle.Information + MsgBoxStyle.SystemModal, MsgBoxStyle), gsPopupTitle) = MsgBoxResult.Cancel) Then
                                         Return False
@@ -2355,7 +2355,7 @@ Public MustInherit Class TestCaseBase
                                     AddHandler BT.ErrorOccurred, AddressOf Me.Instrument_ErrorOccurred
                                     AddHandler BT.CommandDone, AddressOf Me.Instrument_CommandDone
                                 End If
-                                Me.AddReportLogEntry("Initialization of " & InstrumentNames(InstrumentType.BluetoothTester) & " (" & BT.DeviceName & "): Skipped.", True)
+                                Me.AddReportLogEntry("Initialization of " & InstrumentNames(InstrumentType.itBLUETOOTH_TESTER) & " (" & CType(BT, IInstrumentBase).DeviceName & "): Skipped.", True)
 
                             End If
                         End If
@@ -2363,7 +2363,7 @@ Public MustInherit Class TestCaseBase
                     ' Spectrum analyzer.
                     Case InstrumentShortType.SA.ToString()
                         If (InstrumentFlag And LOAD_SA) Then
-                            If Not Me.LoadInstrument(InstrumentType.Analyzer, InstrumentShortType.SA, SA, j) Then
+                            If Not Me.LoadInstrument(InstrumentType.itSIGNAL_ANALYZER, InstrumentShortType.SA, SA, j) Then
                                 Me.AddReportLogEntry(vbCr & "SA: ERROR: Initialization of signal analyzer: failed", True)
                                 If (MsgBox("SA: ERROR: Initialization of signal analyzer: failed" & vbNewLine & "Continue loading instruments?", CType(MsgBoxStyle.OkCancel + MsgBoxStyle.Information + MsgBoxStyle.SystemModal, MsgBoxStyle), gsPopupTitle) = MsgBoxResult.Cancel) Then
                                     Return False
@@ -2378,7 +2378,7 @@ Public MustInherit Class TestCaseBase
                     ' Signal generator.
                     Case InstrumentShortType.SG_L.ToString()
                         If (InstrumentFlag And LOAD_SG) Then
-                            If Not Me.LoadInstrument(InstrumentType.SigGen, InstrumentShortType.SG_L, SG1, j) Then
+                            If Not Me.LoadInstrument(InstrumentType.itSIGNAL_GENERATOR, InstrumentShortType.SG_L, SG1, j) Then
                                 Me.AddReportLogEntry(vbCr & "ERROR: Initialization of signal generator: failed", True)
                                 If (MsgBox("ERROR: Initialization of signal generator: failed" & vbNewLine & "Continue loading instruments?", CType(MsgBoxStyle.OkCancel + MsgBoxStyle.Information + MsgBoxStyle.SystemModal, MsgBoxStyle), gsPopupTitle) = MsgBoxResult.Cancel) Then
                                     Return False
@@ -2394,7 +2394,7 @@ Public MustInherit Class TestCaseBase
 
                     Case InstrumentShortType.SG_H.ToString()
                         If (InstrumentFlag And LOAD_SGH) Then
-                            If Not Me.LoadInstrument(InstrumentType.SigGen, InstrumentShortType.SG_H, SGH, j) Then
+                            If Not Me.LoadInstrument(InstrumentType.itSIGNAL_GENERATOR, InstrumentShortType.SG_H, SGH, j) Then
                                 Me.AddReportLogEntry(vbCr & "ERROR: Initialization of signal generator: failed", True)
                                 If (MsgBox("ERROR: Initialization of signal generator: failed" & vbNewLine & "Continue loading instruments?", CType(MsgBoxStyle.OkCancel + MsgBoxStyle.Information + MsgBoxStyle.SystemModal, MsgBoxStyle), gsPopupTitle) = MsgBoxResult.Cancel) Then
                                     Return False
@@ -2410,7 +2410,7 @@ Public MustInherit Class TestCaseBase
                     Case InstrumentShortType.SU.ToString()
                         If (InstrumentFlag And LOAD_SU) Then
                             If Not gbSkipSUReset Then
-                                If Not Me.LoadInstrument(InstrumentType.SwitchingUnit, InstrumentShortType.SU, SU, j) Then
+                                If Not Me.LoadInstrument(InstrumentType.itSWITCH_UNIT, InstrumentShortType.SU, SU, j) Then
                                     Me.AddReportLogEntry(vbCr & "SU: ERROR: Initialization of Switching Unit: failed", True)
                                     If (MsgBox("SU: ERROR: Initialization of Switching Unit: failed" & vbNewLine & "Continue loading instruments?", CType(MsgBoxStyle.OkCancel + MsgBoxStyle.Information + MsgBoxStyle.SystemModal, MsgBoxStyle), gsPopupTitle) = MsgBoxResult.Cancel) Then
                                         Return False
@@ -2434,7 +2434,7 @@ Public MustInherit Class TestCaseBase
                     ' Power meter.
                     Case InstrumentShortType.PM.ToString()
                         If (InstrumentFlag And LOAD_PM) Then
-                            If Me.LoadInstrument(InstrumentType.PowerMeter, InstrumentShortType.PM, PM, j) Then
+                            If Me.LoadInstrument(InstrumentType.itPOWER_METER, InstrumentShortType.PM, PM, j) Then
 
                                 AddHandler PM.ErrorOccurred, AddressOf Me.Instrument_ErrorOccurred
                                 AddHandler PM.CommandDone, AddressOf Me.Instrument_CommandDone
@@ -2543,9 +2543,8 @@ Public MustInherit Class TestCaseBase
                         myAssembly = Reflection.Assembly.LoadFrom(gsTestInstrumentPath & inst.InstrumentDllFile)
                         Me.AddDetailLogEntry("Identified Step 2: Load from " & gsTestInstrumentPath & inst.InstrumentDllFile)
 
-                        ExamineAssembly(myAssembly, InstrumentInterfaces(Instrumenttype), AvailablePluginList)
                         Me.AddDetailLogEntry("Identified Step 3: Create Instance")
-                        TheInstrument = DirectCast(CreateInstance(AvailablePluginList(0)), IInstrumentBase)
+                        TheInstrument = DirectCast(New cInterfaceLoader().loadInterfacebyDllFileName(gsTestInstrumentPath & inst.InstrumentDllFile, InstrumentInterfaces(Instrumenttype)), IInstrumentBase)
                     End If
 
 ConfigureInstrument:
@@ -2609,7 +2608,7 @@ ConfigureInstrument:
         If Not InstrumentConfiguration.Instruments(1).InstrumentDllFile Is Nothing Then
             For i As Short = 0 To InstrumentConfiguration.Instruments.Length - 1
                 If InstrumentConfiguration.Instruments(i).InstrumentName = InstrumentShortType.PS.ToString() Then
-                    If Me.LoadInstrument(InstrumentType.PowerSupply, InstrumentShortType.PS, PS, i) Then
+                    If Me.LoadInstrument(InstrumentType.itPOWER_SUPPLY, InstrumentShortType.PS, PS, i) Then
                         AddHandler PS.ErrorOccurred, AddressOf Me.Instrument_ErrorOccurred
                         AddHandler PS.CommandDone, AddressOf Me.Instrument_CommandDone
                         Return True

@@ -111,6 +111,9 @@ Partial Public Class bt_edr_base
         LE_LR
 
         NULL
+
+        ' Unmodulated carrier, for measuring path loss.
+        UNM0
     End Enum
 
 

@@ -400,8 +400,8 @@ Partial Public Class cOUT_Command_Definition_Dialog
        Else
            outCommand.eCommandType = COMMAND_TYPE.QUERY
        End If
-       outCommand.sCommandInHexStr() = tree.selectTree_Interface(iInterface).selectInterfaceCommand(iCommand).selectInterfaceCommandStep(iStep).sSend
-       outCommand.sCommandResponseInHex() = tree.selectTree_Interface(iInterface).selectInterfaceCommand(iCommand).selectInterfaceCommandStep(iStep).sReceive
+       outCommand.sCommandInHexStr = tree.selectTree_Interface(iInterface).selectInterfaceCommand(iCommand).selectInterfaceCommandStep(iStep).sSend
+       outCommand.sCommandResponseInHex = tree.selectTree_Interface(iInterface).selectInterfaceCommand(iCommand).selectInterfaceCommandStep(iStep).sReceive
        If outCommand.sCommandName.Equals(ute.gs_CommandName_LE_TxTest) Then
            outCommand.sCommandInHexStr &= "002500" 'test type - tx test, test frequency - 37, test length 00
        ElseIf outCommand.sCommandName.Equals(ute.gs_CommandName_LE_RxTest) Then
@@ -411,7 +411,7 @@ Partial Public Class cOUT_Command_Definition_Dialog
        ElseIf outCommand.sCommandName.Equals(ute.gs_CommandName_LE_RxTest_2M) Then
            outCommand.sCommandInHexStr &= "000200" 'test frequency - 0
        End If
-       outCommand.sResultStringInHex() = "0x0000" 'Set default result.
+       outCommand.sResultStringInHex = "0x0000" 'Set default result.
        ' The hardware is chosen by the interface name in the grid row, not by the tree entry.
        outCommand.eControlHardware = convertHardwareInterfaceFriendlyName_to_Enum(CStr(DataGridView_1Interface.Rows(iInterface).Cells(0).Value))
        If outCommand.eControlHardware = CONTROL_HARDWARE.HW_TwoWire Then
@@ -429,7 +429,7 @@ Partial Public Class cOUT_Command_Definition_Dialog
                If outCommand.eCommandType = COMMAND_TYPE.QUERYRESULTAPPENDED Then
                    ' The dashes are removed and the value is parsed as base 16, which also
                    ' accepts the "0x" prefix. For example, "0x001F" gives 31.
-                   Log2TextBox("  Packets: " & (Convert.ToInt32(outCommand.sResultStringInHex().Replace("-", ""), 16)))
+                   Log2TextBox("  Packets: " & (Convert.ToInt32(outCommand.sResultStringInHex.Replace("-", ""), 16)))
                End If
                ' iStatus is held per command, so each step overwrites it. The tree keeps the
                ' outcome of the last step, while the grid icon set in performCommand keeps the

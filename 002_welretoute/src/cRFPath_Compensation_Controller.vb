@@ -365,10 +365,9 @@ Public Class cRFPath_Compensation_Controller
 
                         ' load the DLL 
                         myInstrumentAssembly = System.Reflection.Assembly.LoadFrom(gsTestInstrumentPath & myInstrument.InstrumentDllFile)
-                        ExamineAssembly(myInstrumentAssembly, InstrumentInterfaces(Instrumenttype), allPlugins)
 
                         ' look for the custom control interface
-                        TheInstrument = CreateInstance(allPlugins(0))
+                        TheInstrument = New cInterfaceLoader().loadInterfacebyDllFileName(gsTestInstrumentPath & myInstrument.InstrumentDllFile, InstrumentInterfaces(Instrumenttype))
 
                         ' GPIB and TCPIP each get their own settings. Any other IO type gets no
                         ' Configuration call before Initialize. TheInstrument is typed Object, so
@@ -463,18 +462,18 @@ Public Class cRFPath_Compensation_Controller
 
             m_instrumentConfiguration = guActiveInstrumentConfiguration
 
-            If Not LoadInstrument(InstrumentType.Analyzing, InstrumentShortType.SignalAnalyzer, m_SA) Then
+            If Not LoadInstrument(InstrumentType.itSIGNAL_ANALYZER, InstrumentShortType.SA, m_SA) Then
                 Throw New InstrumentsException("ERROR: Fail to load test instrument.(Signal Analyzer)")
             End If
             AddHandler m_SA.ErrorOccurred, AddressOf Instrument_ErrorOccurred
 
-            If Not LoadInstrument(InstrumentType.TestSet, InstrumentShortType.BluetoothTester, m_BT) Then
+            If Not LoadInstrument(InstrumentType.itBLUETOOTH_TESTER, InstrumentShortType.BT, m_BT) Then
                 Throw New InstrumentsException("ERROR: Fail to load test instrument.(Bluetooth Tester)")
             End If
             AddHandler m_BT.ErrorOccurred, AddressOf Instrument_ErrorOccurred
             AddHandler m_BT.CommandDone, AddressOf Instrument_CommandDone
 
-            If Not LoadInstrument(InstrumentType.Generating, InstrumentShortType.LowSignalGenerator, m_SG_LOW) Then
+            If Not LoadInstrument(InstrumentType.itSIGNAL_GENERATOR, InstrumentShortType.SG_L, m_SG_LOW) Then
                 Throw New InstrumentsException("ERROR: Fail to load test instrument.(Low Freq Signal Generator)")
             End If
             AddHandler m_SG_LOW.ErrorOccurred, AddressOf Instrument_ErrorOccurred
@@ -482,19 +481,19 @@ Public Class cRFPath_Compensation_Controller
 
             ' Only the high-frequency generator is optional, and its failure is reported as a
             ' warning. Every other load failure throws to the catch below, which aborts the run.
-            If Not LoadInstrument(InstrumentType.Generating, InstrumentShortType.HighSignalGenerator, m_SG_HIGH) Then
+            If Not LoadInstrument(InstrumentType.itSIGNAL_GENERATOR, InstrumentShortType.SG_H, m_SG_HIGH) Then
                 RaiseEvent RFPath_Compensation_Execution_Message("WARNING: Could not load High Frequency Signal Generator, Path Compensation for corresponding paths will not be performed!", True)
             End If
             AddHandler m_SG_HIGH.ErrorOccurred, AddressOf Instrument_ErrorOccurred
             AddHandler m_SG_HIGH.CommandDone, AddressOf Instrument_CommandDone
 
-            If Not LoadInstrument(InstrumentType.Routing, InstrumentShortType.SwitchingUnit, m_SU) Then
+            If Not LoadInstrument(InstrumentType.itSWITCH_UNIT, InstrumentShortType.SU, m_SU) Then
                 Throw New InstrumentsException("ERROR: Fail to load test instrument.(Switching Unit)")
             End If
             AddHandler m_SU.ErrorOccurred, AddressOf Instrument_ErrorOccurred
             AddHandler m_SU.CommandDone, AddressOf Instrument_CommandDone
 
-            If Not LoadInstrument(InstrumentType.Measuring, InstrumentShortType.PowerMeter, m_PM) Then
+            If Not LoadInstrument(InstrumentType.itPOWER_METER, InstrumentShortType.PM, m_PM) Then
                 Throw New InstrumentsException("ERROR: Fail to load test instrument.(Power Meter)")
             End If
             AddHandler m_PM.ErrorOccurred, AddressOf Instrument_ErrorOccurred
@@ -726,7 +725,7 @@ Public Class cRFPath_Compensation_Controller
         m_SA.SweepContinuous = (False)
         ' Testers whose name contains "CMW" use a free-running trigger with a 0.2 s sweep instead
         ' of the external trigger and 0.0032 s sweep set above.
-        If (m_BT.DeviceName.Contains("CMW")) Then
+        If (CType(m_BT, IInstrumentBase).DeviceName.Contains("CMW")) Then
             m_SA.TriggerType = SaTriggerType.ttFREE_RUN
             m_SA.SweepTime = 0.2
         End If
@@ -1587,7 +1586,7 @@ Public Class cRFPath_Compensation_Controller
             _pathdata = Me._crfpath_compensation(_rfpath).Get_Data(_freq)
             _comp = _pathdata.Current
 
-            _valid = Me._crfpath_compensation(_rfpath).Valid(_freq)
+            _valid = Me._crfpath_compensation(_rfpath).Get_Data_Validity(_freq)
             Dim _filename_logging As String = gsStartPath & "\RFPC_Retrieve.Log"
             If File.Exists(_filename_logging) Then
                 Dim myfile As New FileInfo(_filename_logging)

@@ -1,0 +1,4 @@
+Public Enum AntennaType As Byte
+    atHORIZONTAL = 0
+    atVERTICAL = 1
+End Enum

@@ -1,0 +1,5 @@
+<Serializable()> _
+Public Structure FrequencyAmplitudePair
+    Public Frequency As Double
+    Public Amplitude As Double
+End Structure

@@ -1,0 +1,5 @@
+<Serializable()> _
+Public Structure FrequencyGainPair
+    Public Frequency As Double
+    Public Gain As Double
+End Structure

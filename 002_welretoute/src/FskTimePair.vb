@@ -1,0 +1,5 @@
+<Serializable()> _
+Public Structure FskTimePair
+    Public TimeStamp As Double
+    Public FskDeviation As Double
+End Structure
