@@ -21,11 +21,13 @@ Public Class ConfigFileInterface
         ' Add any initialization after the InitializeComponent() call.
         Me.Text = interfaceType + " - Launch Configuration"
 
-        ' Only "BTCLI" sets a config path. Any other type leaves it empty, so loading reports the
+        ' Only "BTCLI" and "ADB" set a config path. Any other type leaves it empty, so loading reports the
         ' file as not found.
         Select Case interfaceType
             Case "BTCLI"
                 sConfigFile = gsBtcliConfigPath
+            Case "ADB"
+                sConfigFile = gsAdbConfigPath
 
         End Select
 
