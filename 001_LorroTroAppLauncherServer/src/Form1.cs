@@ -1,5 +1,7 @@
 namespace LorroTro.AppLauncher.Server
 {
+    using System;
+    using System.Net.Sockets;
     using System.ServiceModel;
     using System.Windows.Forms;
     using LorroTro.AutomationInterface.Contract;
@@ -17,7 +19,16 @@ namespace LorroTro.AppLauncher.Server
             // The binding is read from App.config; the client builds the same named binding.
             host = new ServiceHost(typeof(AutomationInterfaceService));
             host.AddServiceEndpoint(typeof(IAutomationInterfaceService), new NetTcpBinding("customTcpBinding"), "net.tcp://localhost:7788/Launch");
-            host.Open();
+            try
+            {
+                host.Open();
+            }
+            catch (Exception e) when (e is AddressAlreadyInUseException || e is SocketException)
+            {
+                // Mono lists other Mono processes under its own name, so Program.Main's check
+                // for a second copy does not see the first one; the port it holds does.
+                Environment.Exit(0);
+            }
         }
     }
 }

@@ -1,0 +1,21 @@
+Public Class TreeTests
+    <Fact>
+    Public Sub DefaultTreeIsSavedAndReadBack()
+        Tree_Interface.buildInterfaceTreeNew()
+        Tree_Interface.tree = Nothing
+        Tree_Interface.loadInterfaceTreeFromFile()
+        Dim tree As TreeItem = Tree_Interface.tree
+        Assert.Equal(cOUT_Command_Definition_Dialog.InterfaceNameList, tree.interfaceList.Select(Function(i) i.sName).ToArray())
+        Assert.All(tree.interfaceList, Sub(i) Assert.Equal(10, i.commandList.Length))
+        Dim usbReset As cStep = tree.selectTree_Interface("USB").selectInterfaceCommand("Reset").selectInterfaceCommandStep(0)
+        Assert.Equal("0x030C00", usbReset.sSend)
+        Assert.Equal(1, tree.selectTree_Interface("USB").selectInterfaceCommand("Reset").stepList.Count)
+    End Sub
+
+    <Fact>
+    Public Sub CommandLookupIgnoresSpaces()
+        Dim link As New cInterface("SSH")
+        Assert.Same(link.selectInterfaceCommand("LE Test End"), link.selectInterfaceCommand(gs_CommandName_LE_TestEnd))
+        Assert.Null(link.selectInterfaceCommand("LE Test Start"))
+    End Sub
+End Class
