@@ -43,13 +43,20 @@ Public Class ConsoleUserInterface
 #Region "Log"
     ''' <summary>
     ''' Saves the image on the clipboard (the chart that TestChartCopyToClipboard copied) as a PNG
-    ''' beside the report and names it in the report.
+    ''' beside the report and names it in the report. Mono's X11 clipboard hands back no image,
+    ''' not even one this process put there; then the chart of gfChartCopy is drawn instead.
     ''' </summary>
     Public Function PasteClipBoard() As Boolean Implements IUserInterface.PasteClipBoard
-        If Not Clipboard.ContainsImage() Then Return False
+        Dim image As Image = If(Clipboard.ContainsImage(), Clipboard.GetImage(), Nothing)
+        If image Is Nothing AndAlso gfChartCopy IsNot Nothing Then
+            Dim chart As Control = gfChartCopy.Controls("C1Chart1")
+            image = New Bitmap(chart.Width, chart.Height)
+            chart.DrawToBitmap(image, New Rectangle(Point.Empty, image.Size))
+        End If
+        If image Is Nothing Then Return False
         m_chartCount += 1
         Dim file As String = Path.ChangeExtension(m_reportFile, Nothing) & "_Chart" & m_chartCount & ".png"
-        Clipboard.GetImage().Save(file, Imaging.ImageFormat.Png)
+        image.Save(file, Imaging.ImageFormat.Png)
         Return AddTextToLog("[Chart: " & file & "]")
     End Function
 
@@ -58,6 +65,8 @@ Public Class ConsoleUserInterface
     End Function
 
     Public Function AddTextToLog(ByVal TextToAdd As String, ByVal SkipCarriageReturn As Boolean) As Boolean Implements IUserInterface.AddTextToLog
+        ' A lone CR ends a line, as in the text box of a windowed host.
+        TextToAdd = Text.RegularExpressions.Regex.Replace(TextToAdd, "\r(?!\n)", Environment.NewLine)
         SyncLock m_report
             If Not SkipCarriageReturn Then TextToAdd &= Environment.NewLine
             Console.Write(TextToAdd)

@@ -40,6 +40,7 @@ Module Program
         gsCSRUE_ConfigPath = data & Path.GetFileName(gsCSRUE_ConfigPath)
         gsOutCode = "SampleOUT"
         gsOutSample = ""
+        gs_PowerClassLEStringOutput = "Class 1"     ' as SampleOUT.xml says (OutPowerClassLE_One)
         Dim outCommandFile As String = gsOutputPath & gsOutCode & gsOutSample & gsDefaultOutCmdFileName
         If Not File.Exists(outCommandFile) Then File.Copy(gsOutputPath & gsDefaultOutCmdFileName, outCommandFile)
         gfChart = New cChartForm()

@@ -135,7 +135,7 @@ Public Class SampleLETestCase
                 If Not CloseInstruments(errorString, SA, SG1, Nothing, m_BT, SU, SGH, PM) Then
                     AddDetailLogEntry(errorString)
                 End If
-                PS.Close()
+                DirectCast(PS, IInstrumentBase).Close()
         End Select
         Return True
     End Function

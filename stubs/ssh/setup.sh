@@ -1,0 +1,30 @@
+#!/bin/sh
+# Stands in for the remote host that the SSH link (SSH_Shell) reaches: starts Debian's own
+# openssh-server (installed by .ci/run) on 127.0.0.1 port 22 with password and keyboard-interactive
+# logins, and a test account whose commands find stubs/bin (the hcitool stand-in) on PATH.
+# Run as root: "setup.sh" starts it, "setup.sh stop" stops it.
+# Account: $OUT_SSH_USER / $OUT_SSH_PASSWORD (default outtest / outtest).
+set -e
+user=${OUT_SSH_USER:-outtest}
+password=${OUT_SSH_PASSWORD:-outtest}
+conf=/run/sshd-outsim.conf
+pidfile=/run/sshd-outsim.pid
+if [ "$1" = stop ]; then
+    [ -f $pidfile ] && kill "$(cat $pidfile)" 2>/dev/null || true
+    exit 0
+fi
+bin=$(cd "$(dirname "$0")/../bin" && pwd)
+id "$user" >/dev/null 2>&1 || useradd -m -s /bin/sh "$user"
+echo "$user:$password" | chpasswd
+ssh-keygen -A >/dev/null
+mkdir -p /run/sshd
+cat >$conf <<CONF
+ListenAddress 127.0.0.1
+Port 22
+PidFile $pidfile
+UsePAM yes
+PasswordAuthentication yes
+KbdInteractiveAuthentication yes
+SetEnv PATH=$bin:/usr/local/bin:/usr/bin:/bin OUTSIM_STATE=$(getent passwd "$user" | cut -d: -f6)/outsim.state
+CONF
+/usr/sbin/sshd -f $conf
