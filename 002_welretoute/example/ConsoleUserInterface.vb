@@ -56,7 +56,9 @@ Public Class ConsoleUserInterface
         If image Is Nothing Then Return False
         m_chartCount += 1
         Dim file As String = Path.ChangeExtension(m_reportFile, Nothing) & "_Chart" & m_chartCount & ".png"
-        image.Save(file, Imaging.ImageFormat.Png)
+        Using stream As FileStream = System.IO.File.Create(file)   ' a stream, so that MONO_IOMAP maps the path
+            image.Save(stream, Imaging.ImageFormat.Png)
+        End Using
         Return AddTextToLog("[Chart: " & file & "]")
     End Function
 

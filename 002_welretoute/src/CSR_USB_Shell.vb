@@ -54,6 +54,7 @@ Public Class CSR_USB_Shell
             ' Runs after every command, whether it returned or threw, so the engine is closed once
             ' per command. Each command therefore opens the connection again in its
             ' LoadParameters_TryConnect step.
+            Try
             Select Case rCommand.eControlHardware
                 Case CONTROL_HARDWARE.HW_CSRUSB
                     CSR_TEDirect_USB_closeTestEngine(ihandle)
@@ -62,6 +63,9 @@ Public Class CSR_USB_Shell
                 Case CONTROL_HARDWARE.HW_CSRuEnergy
                     CSR_TEDirect_uEnergy_uetClose(ihandle_uE)
             End Select
+            Catch ' a dead service channel must not replace the command's own error
+            End Try
+            ihandle = 0 : ihandle_uE = IntPtr.Zero ' closed: the next connect step opens afresh
         End Try
 
         ' Reached only when eControlHardware matches none of the three transports. ERROR_UNKNOWN
@@ -391,6 +395,7 @@ Public Class CSR_USB_Shell
     Private Shared Function SPI_LoadParameters_TryConnect() As Boolean
 
         Dim connection As String = SPI_LoadConnection()
+        checkServiceChannelIsActive()
         Dim bCurrentConnection As Boolean = False
 
         If Not String.IsNullOrEmpty(connection) Then
@@ -451,7 +456,11 @@ Public Class CSR_USB_Shell
                 Initialize()
             End If
         Catch ex As Exception
-            Initialize()
+            Try
+                Initialize()
+            Catch ex2 As Exception
+                Throw New GenericException("CSR: Error: Failed to establish connection to the automation service: " & ex2.Message & vbNewLine)
+            End Try
         End Try
     End Sub
 
@@ -621,7 +630,7 @@ Public Class CSR_USB_Shell
                 Case gs_CommandName_LE_TestEnd
                     ' These receive the RSSI average and reserved outputs of the results call;
                     ' their values are not used afterwards.
-                    Dim rfChannelsTxLen As UShort = 1
+                    Dim rfChannelsTxLen As Short = 1
                     Dim rfChannelsPayload As UShort = 1
 
 

@@ -389,13 +389,13 @@ Partial Public MustInherit Class cGpibBaseClass
         Dim GPIBbin As IO.StreamWriter
 
         Try
-            If IO.File.Exists(gsStartPath & "gpiblog\gpib.txt") Then  ' If file already exists
-                GPIBbin = IO.File.AppendText(gsStartPath & "gpiblog\" & Instrument & ".txt")
+            If IO.File.Exists(gsStartPath & "\gpiblog\gpib.txt") Then  ' If file already exists
+                GPIBbin = IO.File.AppendText(gsStartPath & "\gpiblog\" & Instrument & ".txt")
                 GPIBbin.WriteLine(System.DateTime.Now.ToString & ": " & GpibString)
                 GPIBbin.Flush()
                 GPIBbin.Close()
             Else
-                GPIBbin = IO.File.CreateText(gsStartPath & "gpiblog\" & Instrument & ".txt")
+                GPIBbin = IO.File.CreateText(gsStartPath & "\gpiblog\" & Instrument & ".txt")
                 GPIBbin.WriteLine(System.DateTime.Now.ToString & ": " & GpibString)
                 GPIBbin.Flush()
                 GPIBbin.Close()
