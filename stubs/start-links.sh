@@ -1,12 +1,13 @@
 #!/bin/sh
 # Starts what the link tests (tests/LinkTests.vb) talk to, as root:
-# - a serial port with the OUT on it: a socat pty pair whose ends are the symlinks COM$OUT_SERIAL_PORT
-#   (the port the library opens, relative to the current directory) and OUT$OUT_SERIAL_PORT in
-#   $OUT_SERIAL_DIR, and the OUT program (stubs/out) serving the OUT end;
-# - the SSH peer (stubs/ssh/setup.sh).
+# - a serial port with the OUT on it: a socat pty pair whose ends are the symlinks COM<n> (the port
+#   the library opens, relative to the current directory) and OUT<n> in $OUT_SERIAL_DIR (default
+#   $TMPDIR/out-links), n = $OUT_SERIAL_PORT (default 1), and the OUT program (stubs/out) on OUT<n>;
+# - the SSH peer (stubs/ssh/setup.sh: $OUT_SSH_USER / $OUT_SSH_PASSWORD).
 # Needs stubs/out built (dotnet build stubs/out/OutSimulator.vbproj). stop-links.sh stops both.
 set -e
 here=$(cd "$(dirname "$0")" && pwd)
+sh "$here/stop-links.sh"    # what an earlier run left
 dir=${OUT_SERIAL_DIR:-${TMPDIR:-/tmp}/out-links}
 port=${OUT_SERIAL_PORT:-1}
 mkdir -p "$dir"

@@ -1,4 +1,5 @@
 Imports System.IO
+Imports System.Drawing
 Imports System.Windows.Forms
 Imports SimulatedInstruments
 
@@ -232,7 +233,7 @@ End Class
 ''' </summary>
 Friend Class ReportUI
     Implements IUserInterface
-    Public ReadOnly Report As New Text.StringBuilder
+    Public ReadOnly Report As New System.Text.StringBuilder
     Public Property Enable As Boolean Implements IUserInterface.Enable
 
     Public Function AddTextToLog(ByVal text As String) As Boolean Implements IUserInterface.AddTextToLog

@@ -81,19 +81,13 @@ Public Class LinkTests
     ''' </summary>
     Private Shared Sub SendDefaultCommands(link As CONTROL_HARDWARE)
         Dim parameters As New cOutParameterSet With {.Frequency = 2440, .PacketLength = 37, .PHY = 1}
-        Dim sinceSent As New Stopwatch(), sinceAnswered As New Stopwatch()
+        Dim receiving As New Stopwatch()
         For i As Integer = 0 To 9
             Dim cmd As cOutCommands = Command(link, i)
-            If i = 8 Then sinceSent.Start()
-            If i = 9 Then sinceAnswered.Stop()
+            If i = 8 Then receiving.Start()
+            If i = 9 Then Threading.Thread.Sleep(100)
             Assert.True(edr_out_parameters.SendOutCommand(cmd, parameters), cmd.sCommandName)
-            If i = 8 Then sinceAnswered.Start()
-            If i = 9 Then
-                sinceSent.Stop()
-                Dim count As Integer = Convert.ToInt32(cmd.sResultStringInHex.Replace("-", ""), 16)
-                Assert.InRange(count, CInt(sinceAnswered.Elapsed.TotalMilliseconds / 0.625) - 2, CInt(sinceSent.Elapsed.TotalMilliseconds / 0.625) + 2)
-                Assert.True(count > 0)
-            End If
+            If i = 9 Then Assert.InRange(Convert.ToInt32(cmd.sResultStringInHex.Replace("-", ""), 16), 160, CInt(receiving.ElapsedMilliseconds / 0.625) + 2)
         Next
     End Sub
 
@@ -157,6 +151,7 @@ Public Class LinkTests
 
     <Fact>
     Public Sub AdbDeviceNotFoundIsOutError()
+        ' A launch whose output is adb's answer when no device is attached.
         WriteToolConfig("ADB_Config.xml", gsAdbConfigPath, "/bin/sh", "-c ""echo error: device not found""")
         CommandLineInterface.Uninitialize()    ' an ADB session left open is not launched again
         Dim ex = Assert.Throws(Of OUTException)(Function() edr_out_parameters.SendOutCommand(Command(CONTROL_HARDWARE.HW_ADB, 0)))

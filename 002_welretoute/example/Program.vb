@@ -2,7 +2,8 @@ Imports System.IO
 Imports System.Threading
 
 ''' <summary>
-''' The host test engine's part, on the console: "example run" runs the sample test case.
+''' The host test engine's part, on the console: "example run" runs the sample test case,
+''' "example explorer" opens the Automation Explorer.
 ''' </summary>
 Module Program
 
@@ -10,8 +11,10 @@ Module Program
         Select Case If(args.Length > 0, args(0).ToLower(), "")
             Case "run"
                 Return RunSample()
+            Case "explorer"
+                Return OpenExplorer()
             Case Else
-                Console.Error.WriteLine("usage: example run")
+                Console.Error.WriteLine("usage: example run | explorer")
                 Return 2
         End Select
     End Function
@@ -46,6 +49,18 @@ Module Program
         gfChart = New cChartForm()
         gfChartCopy = New cChartForm()
     End Sub
+
+    ''' <summary>
+    ''' Opens the Automation Explorer as the host does: the OUT command tree loaded (defaults built
+    ''' and saved on first use), then the dialog, modal.
+    ''' </summary>
+    Private Function OpenExplorer() As Integer
+        ConfigureHost()
+        Tree_Interface.loadInterfaceTreeFromFile()
+        Dim dialog As New cOUT_Command_Definition_Dialog(cOUT_Command_Definition_Dialog.HW_USB, False)
+        dialog.ShowDialog()
+        Return 0
+    End Function
 
     ''' <summary>
     ''' Runs the sample test case as the host engine does. While it runs, a line "p" on standard

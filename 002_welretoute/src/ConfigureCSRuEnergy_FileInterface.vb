@@ -113,7 +113,7 @@ Public Class ConfigureCSRuEnergy_FileInterface
     End Sub
 
     Private Sub Button_uenergy_Upload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_uenergy_Upload.Click
-        Dim handle As Int32 = 0
+        Dim handle As IntPtr = 0
         Dim cacheLevel As Byte = 0
         Dim statusCode As Int32
 
@@ -153,7 +153,7 @@ Public Class ConfigureCSRuEnergy_FileInterface
 
         Dim tmpCsKey As String
 
-        Dim handle As Int32 = 0
+        Dim handle As IntPtr = 0
         ' should be set to the output buffer size
         Dim outputSize As Int32 = 255
         Dim statusCode As Int32
@@ -175,7 +175,7 @@ Public Class ConfigureCSRuEnergy_FileInterface
         Dim txMode As Byte
         ' Rx
         Dim digitalGain As Int32
-        Dim expectedPackets As UInt16
+        Dim expectedPackets As Int16
         Dim returnedPacketsEDR As UInt16
 
         If (Me.ComboBox_uEnergy_Transport.Items.Count = 0) Or (Me.ComboBox_uEnergy_Transport.Text = "") Then

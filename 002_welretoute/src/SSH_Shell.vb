@@ -193,7 +193,7 @@ Public Class SSH_Shell
                     Throw New OUTException(m_sLogMessage)
                 Else
                     Try
-                        sResult = checkFullCommandResponseAgainstTree(rCommand.sCommandResponseInHex, sReceivedData, CommandLineInterface.Endian.Big)
+                        sResult = checkFullCommandResponseAgainstTree(rCommand.sCommandResponseInHex, sReceivedData, CommandLineInterface.Endian.Little)
                         rResult = SEND_RESULT.OK
                         ' Every "0x" is removed, e.g. "0x1A" is stored as "1A".
                         If sResult.Contains("0x") Then
@@ -318,6 +318,12 @@ Public Class SSH_Shell
                     Return sendString
                 End If
 
+            ' The enhanced tests append PHY (receiver: PHY and modulation index) to the plain tests'
+            ' parameters, as ADB reads them; <F>, <L> and <P> are filled as for the plain tests.
+            Case gs_CommandName_LE_TxTest_2M
+                If CommandWithParams.Length >= 8 Then Return ReplaceKnownCommandFlags(gs_CommandName_LE_TxTest, CommandWithParams.Remove(CommandWithParams.Length - 2), sendString)
+            Case gs_CommandName_LE_RxTest_2M
+                If CommandWithParams.Length >= 6 Then Return ReplaceKnownCommandFlags(gs_CommandName_LE_RxTest, CommandWithParams.Remove(CommandWithParams.Length - 4), sendString)
         End Select
 
         Return sendString

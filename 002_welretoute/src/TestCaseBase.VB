@@ -1814,7 +1814,7 @@ Public MustInherit Class TestCaseBase
     End Sub
 
     Public Overridable Sub ResumeTestCase() Implements ITestCase.ResumeTestCase
-        If (startTestThread.ThreadState And ThreadState.Suspended) <> 0 Then
+        If (startTestThread.ThreadState And (ThreadState.Suspended Or ThreadState.SuspendRequested)) <> 0 Then
             startTestThread.Resume()
             CurrentState = eState.RUNNING
         Else

@@ -9,10 +9,8 @@ user=${OUT_SSH_USER:-outtest}
 password=${OUT_SSH_PASSWORD:-outtest}
 conf=/run/sshd-outsim.conf
 pidfile=/run/sshd-outsim.pid
-if [ "$1" = stop ]; then
-    [ -f $pidfile ] && kill "$(cat $pidfile)" 2>/dev/null || true
-    exit 0
-fi
+[ -f $pidfile ] && kill "$(cat $pidfile)" 2>/dev/null && sleep 0.5    # one started before
+[ "${1:-}" = stop ] && exit 0
 bin=$(cd "$(dirname "$0")/../bin" && pwd)
 id "$user" >/dev/null 2>&1 || useradd -m -s /bin/sh "$user"
 echo "$user:$password" | chpasswd
