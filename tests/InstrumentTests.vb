@@ -17,7 +17,7 @@ Public Class InstrumentTests
     Public Sub New()
         Directory.CreateDirectory(mFolder)
         gsStartPath = mFolder
-        gsTestInstrumentPath = AppDomain.CurrentDomain.BaseDirectory
+        gsTestInstrumentPath = TestFolder
         gbSkipCBTReset = False
     End Sub
 
@@ -27,7 +27,7 @@ Public Class InstrumentTests
 
     <Fact>
     Public Sub TheExampleConfigurationLoadsEveryInstrument()
-        Dim config = DirectCast(LoadConfigurationFromXml(AppDomain.CurrentDomain.BaseDirectory & "../../../../002_welretoute/example/data/Simulation.xml", GetType(cInstrumentConfiguration)), cInstrumentConfiguration)
+        Dim config = DirectCast(LoadConfigurationFromXml(TestFolder & "../../../../002_welretoute/example/data/Simulation.xml", GetType(cInstrumentConfiguration)), cInstrumentConfiguration)
         Dim tc As New LoaderCase(True, config)
         Assert.True(tc.LoadTestInstruments(config, "", sa, sg, bt, su, pm, sgh))
         Assert.True(tc.LoadPowerSupply(config, "", ps))
@@ -145,6 +145,7 @@ End Class
 Friend Module TestBench
     Friend Const SimDll As String = "SimulatedInstruments.dll"
     Friend ReadOnly TestDll As String = Path.GetFileName(GetType(GpibPowerSupply).Assembly.Location)
+    Friend ReadOnly TestFolder As String = Path.GetDirectoryName(GetType(GpibPowerSupply).Assembly.Location) & Path.DirectorySeparatorChar
 
     ''' <summary>
     ''' An address starting with "GPIB" makes a GPIB entry, any other a TCP/IP entry.

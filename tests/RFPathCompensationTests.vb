@@ -16,7 +16,7 @@ Public Class RFPathCompensationTests
         Directory.CreateDirectory(mFolder)
         gsStartPath = mFolder
         gsCalFilePath = mFolder & Path.DirectorySeparatorChar
-        gsTestInstrumentPath = AppDomain.CurrentDomain.BaseDirectory
+        gsTestInstrumentPath = TestFolder
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
