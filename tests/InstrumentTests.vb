@@ -145,7 +145,7 @@ End Class
 Friend Module TestBench
     Friend Const SimDll As String = "SimulatedInstruments.dll"
     Friend ReadOnly TestDll As String = Path.GetFileName(GetType(GpibPowerSupply).Assembly.Location)
-    Friend ReadOnly TestFolder As String = Path.GetDirectoryName(GetType(GpibPowerSupply).Assembly.Location) & Path.DirectorySeparatorChar
+    Friend ReadOnly TestFolder As String = AppDomain.CurrentDomain.BaseDirectory.TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
 
     ''' <summary>
     ''' An address starting with "GPIB" makes a GPIB entry, any other a TCP/IP entry.
