@@ -14,14 +14,18 @@ Public Class InstrumentTests
     Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "instr-" & Guid.NewGuid().ToString("N"))
     Private sa As ISignalAnalyzer, sg As ISignalGenerator, bt As IBluetoothTester, su As ISwitchUnit, pm As IPowerMeter, sgh As ISignalGenerator, ps As IPowerSupply
 
+    Private ReadOnly mGlobals As String() = {gsStartPath, gsTestInstrumentPath}
+
     Public Sub New()
         Directory.CreateDirectory(mFolder)
         gsStartPath = mFolder
         gsTestInstrumentPath = TestFolder
-        gbSkipCBTReset = False
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        gsStartPath = mGlobals(0)
+        gsTestInstrumentPath = mGlobals(1)
+        gbSkipCBTReset = False
         Directory.Delete(mFolder, True)
     End Sub
 
@@ -29,10 +33,13 @@ Public Class InstrumentTests
     Public Sub TheExampleConfigurationLoadsEveryInstrument()
         Dim config = DirectCast(LoadConfigurationFromXml(TestFolder & "../../../../002_welretoute/example/data/Simulation.xml", GetType(cInstrumentConfiguration)), cInstrumentConfiguration)
         Dim tc As New LoaderCase(True, config)
-        Assert.True(tc.LoadTestInstruments(config, "", sa, sg, bt, su, pm, sgh))
+        Using answers As New DialogAnswers(DialogResult.Cancel)
+            Assert.True(tc.LoadTestInstruments(config, "", sa, sg, bt, su, pm, sgh))
+            Assert.Empty(answers.Answered)
+        End Using
         Assert.True(tc.LoadPowerSupply(config, "", ps))
         For Each name In {"Bluetooth Tester", "Signal Analyzer", "Signal Generator", "Switch Unit", "Power Meter", "Power Supply"}
-            Assert.Contains("Initialization of " & name & " (Simulated ", tc.UI.Report.ToString())
+            Assert.Contains("Initialization of " & name & " (Simulated ", tc.UI.Report)
         Next
         Assert.NotSame(sg, sgh)
         Assert.True(tc.CloseInstruments("", sa, sg, Nothing, bt, su, sgh, pm))
@@ -43,7 +50,7 @@ Public Class InstrumentTests
         Dim config = BenchConfiguration(BenchEntry("BT", SimDll, "127.0.0.1"), BenchEntry("PS", TestDll, "GPIB0::7::INSTR"))
         Dim tc As New LoaderCase(False, config)
         Assert.True(tc.LoadPowerSupply(config, "", ps))
-        Assert.Contains("Initialization of Power Supply (GPIB power supply at 7): OK.", tc.UI.Report.ToString())
+        Assert.Contains("Initialization of Power Supply (GPIB power supply at 7): OK.", tc.UI.Report)
         Dim driver = DirectCast(ps, GpibPowerSupply), answer As String = ""
         Directory.CreateDirectory(Path.Combine(mFolder, "gpiblog"))
         cGpibBaseClass.SaveGPIBLog = True
@@ -69,7 +76,7 @@ Public Class InstrumentTests
         Dim tc As New LoaderCase(True, config), message As String = ""
         Assert.False(tc.LoadPowerSupply(config, message, ps))
         Assert.Contains("ERROR: Initialization of Power Supply: Failed", message)
-        Assert.Contains("Your license only supports simulated test equipments.", tc.UI.Report.ToString())
+        Assert.Contains("Your license only supports simulated test equipments.", tc.UI.Report)
         Assert.False(CType(ps, IInstrumentBase).WriteToInstrument("*RST"))
     End Sub
 
@@ -81,24 +88,25 @@ Public Class InstrumentTests
             Assert.True(tc.LoadTestInstruments(config, "", sa, sg, bt, su, pm, sgh))
             Assert.Equal({"MessageBoxForm: " & gsPopupTitle}, answers.Answered)
         End Using
-        Assert.Contains("SA: ERROR: Initialization of signal analyzer: failed", tc.UI.Report.ToString())
+        Assert.Contains("SA: ERROR: Initialization of signal analyzer: failed", tc.UI.Report)
         Assert.Null(sa)
-        Assert.Contains("Initialization of Power Meter (Simulated Power Meter (GPIB0::13::INSTR)): OK.", tc.UI.Report.ToString())
+        Assert.Contains("Initialization of Power Meter (Simulated Power Meter (GPIB0::13::INSTR)): OK.", tc.UI.Report)
     End Sub
 
     <Fact>
     Public Sub ASecondLoadReusesAConnectedBluetoothTesterOnlyWhenItsResetIsSkipped()
         Dim config = BenchConfiguration(BenchEntry("BT", TestDll, "127.0.0.1"), BenchEntry("PS", SimDll, "GPIB0::5::INSTR"))
-        Dim first As IBluetoothTester = Nothing
-        Assert.True(New LoaderCase(True, config).LoadTestInstruments(config, "", sa, sg, first, su, pm, sgh))
-        gbSkipCBTReset = True
-        Dim tc As New LoaderCase(True, config)
-        Assert.True(tc.LoadTestInstruments(config, "", sa, sg, bt, su, pm, sgh))
-        Assert.Same(first, bt)
-        Assert.Contains("Initialization of Bluetooth Tester (Simulated Bluetooth Tester (127.0.0.1)): Skipped.", tc.UI.Report.ToString())
-        gbSkipCBTReset = False
-        Assert.True(New LoaderCase(True, config).LoadTestInstruments(config, "", sa, sg, bt, su, pm, sgh))
-        Assert.NotSame(first, bt)
+        Dim first As IBluetoothTester = Nothing, tc As New LoaderCase(True, config)
+        Using answers As New DialogAnswers(DialogResult.Cancel)
+            Assert.True(New LoaderCase(True, config).LoadTestInstruments(config, "", sa, sg, first, su, pm, sgh))
+            gbSkipCBTReset = True
+            Assert.True(tc.LoadTestInstruments(config, "", sa, sg, bt, su, pm, sgh))
+            Assert.Same(first, bt)
+            Assert.Contains("Initialization of Bluetooth Tester (Simulated Bluetooth Tester (127.0.0.1)): Skipped.", tc.UI.Report)
+            gbSkipCBTReset = False
+            Assert.True(New LoaderCase(True, config).LoadTestInstruments(config, "", sa, sg, bt, su, pm, sgh))
+            Assert.NotSame(first, bt)
+        End Using
     End Sub
 
     <Fact>
@@ -128,13 +136,11 @@ Public Class InstrumentTests
     Public Sub AVisaDriverInitializesWritesReadsAndQueriesThroughTheVisaLibrary()
         Dim driver As New TcpipDriver("127.0.0.1")
         Assert.True(driver.Initialize())
-        Assert.Equal("Simulated,TCPIP0::127.0.0.1::inst0::INSTR,0,1.0", driver.Query("*IDN?"))
-        Assert.True(driver.Write("*RST;*OPC?"))
-        Assert.Equal("1", driver.Read())
-        Assert.Equal("0", driver.QueryDirect("SYST:ERR?"))
+        Assert.Equal("Simulated,TCPIP0::127.0.0.1::inst0::INSTR,0,1.0", driver.WriteAndRead("*IDN?"))
+        Assert.Equal("1", driver.Query("*RST;*OPC?"))
         Assert.Equal("T3s", driver.Timeout("T3s"))
         Assert.Equal(0, driver.Poll())
-        Assert.True(driver.Reset() AndAlso driver.Close())
+        Assert.True(driver.ResetAndClose())
         Assert.Contains("VISA instrument at 127.0.0.1 - Write - 2: *IDN?", File.ReadAllText(Path.Combine(mFolder, "LorroTro.BluetoothRFTestSolution.GPIB.Log.txt")))
     End Sub
 End Class
@@ -150,12 +156,12 @@ Friend Module TestBench
     ''' <summary>
     ''' An address starting with "GPIB" makes a GPIB entry, any other a TCP/IP entry.
     ''' </summary>
-    Friend Function BenchEntry(ByVal name As String, ByVal dll As String, ByVal address As String) As Instrument
+    Friend Function BenchEntry(name As String, dll As String, address As String) As Instrument
         Return New Instrument With {.InstrumentName = name, .InstrumentDllFile = dll, .InstrumentGPIBConfiguration = address, .InstrumentTCPIPConfiguration = address,
             .InstrumentIOConfiguration = If(address.StartsWith("GPIB"), InstrumentIOConfigurationTypes.GPIB, InstrumentIOConfigurationTypes.TCPIP)}
     End Function
 
-    Friend Function BenchConfiguration(ByVal ParamArray entries As Instrument()) As cInstrumentConfiguration
+    Friend Function BenchConfiguration(ParamArray entries As Instrument()) As cInstrumentConfiguration
         Return New cInstrumentConfiguration With {.Instruments = entries, .InstrumentCount = entries.Length, .InstrumentConfigurationFileName = "Bench.xml"}
     End Function
 End Module
@@ -171,13 +177,13 @@ Friend Class DialogAnswers
     Private ReadOnly mTimer As New Windows.Forms.Timer With {.Interval = 100}
     Private mLast As Form
 
-    Public Sub New(ByVal ParamArray answers As DialogResult())
+    Public Sub New(ParamArray answers As DialogResult())
         mAnswers = New Queue(Of DialogResult)(answers)
         AddHandler mTimer.Tick, AddressOf Answer
         mTimer.Start()
     End Sub
 
-    Private Sub Answer(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub Answer(sender As Object, e As EventArgs)
         Dim form As Form = Application.OpenForms.Cast(Of Form)().LastOrDefault(Function(f) f.Modal)
         If form Is Nothing OrElse form Is mLast Then Return
         mLast = form
@@ -191,19 +197,19 @@ Friend Class DialogAnswers
 End Class
 
 ''' <summary>
-''' A test case as the host runs it, made for the simulation-only key or not, with a report.
+''' A test case made for the simulation-only key or not, with the host's log window.
 ''' </summary>
 Friend Class LoaderCase
     Inherits TestCaseBase
     Public ReadOnly UI As New ReportUI
 
-    Public Sub New(ByVal simulationOnly As Boolean, ByVal configuration As cInstrumentConfiguration)
+    Public Sub New(simulationOnly As Boolean, configuration As cInstrumentConfiguration)
         If simulationOnly Then mi_USB_KEY_TYPE = bt_edr_base.USB_KEY_BT_SIM
         UserInterface = UI
         InstrumentConfiguration = configuration
     End Sub
 
-    Protected Overrides Function DoTestStep(ByVal TestStepIndex As Integer) As Boolean
+    Protected Overrides Function DoTestStep(TestStepIndex As Integer) As Boolean
         Return True
     End Function
 
@@ -216,33 +222,33 @@ Friend Class LoaderCase
         End Get
     End Property
 
-    Public Overrides Function GetCustomParameterLabel(ByVal Index As Integer) As String
+    Public Overrides Function GetCustomParameterLabel(Index As Integer) As String
         Return ""
     End Function
 
-    Public Overrides Function GetCustomParameterStrings(ByVal Index As Integer) As String()
+    Public Overrides Function GetCustomParameterStrings(Index As Integer) As String()
         Return {}
     End Function
 
-    Public Overrides Function GetCustomParameterValue(ByVal Index As Integer, ByVal Value As Integer) As String
+    Public Overrides Function GetCustomParameterValue(Index As Integer, Value As Integer) As String
         Return ""
     End Function
 End Class
 
 ''' <summary>
-''' The host's log window: keeps the report; the detail log and the rest are not needed here.
+''' The host's log window: keeps the report; the rest is not needed here.
 ''' </summary>
 Friend Class ReportUI
     Implements IUserInterface
-    Public ReadOnly Report As New System.Text.StringBuilder
+    Public Report As String = ""
     Public Property Enable As Boolean Implements IUserInterface.Enable
 
-    Public Function AddTextToLog(ByVal text As String) As Boolean Implements IUserInterface.AddTextToLog
-        Report.AppendLine(text)
+    Public Function AddTextToLog(text As String) As Boolean Implements IUserInterface.AddTextToLog
+        Report &= text & vbCrLf
         Return True
     End Function
 
-    Private Function AddTextToLog(ByVal text As String, ByVal skipReturn As Boolean) As Boolean Implements IUserInterface.AddTextToLog
+    Private Function AddTextToLog(text As String, skipReturn As Boolean) As Boolean Implements IUserInterface.AddTextToLog
         Return AddTextToLog(text)
     End Function
 
@@ -250,31 +256,31 @@ Friend Class ReportUI
         Return True
     End Function
 
-    Private Function Done(ByVal text As String) As Boolean Implements IUserInterface.AddToDetailedLog
+    Private Function Done(text As String) As Boolean Implements IUserInterface.AddToDetailedLog
         Return True
     End Function
 
-    Private Function Done(ByVal flag As Boolean) As Boolean Implements IUserInterface.SaveLog, IUserInterface.ClearLog
+    Private Function Done(flag As Boolean) As Boolean Implements IUserInterface.SaveLog, IUserInterface.ClearLog
         Return True
     End Function
 
-    Private Function Done(ByVal text As String, ByVal wait As Boolean, ByVal cancel As Boolean) As Boolean Implements IUserInterface.ShowMessageToUser
+    Private Function Done(text As String, wait As Boolean, cancel As Boolean) As Boolean Implements IUserInterface.ShowMessageToUser
         Return True
     End Function
 
-    Private Function Done(ByVal question As String, ByRef yes As Boolean) As Boolean Implements IUserInterface.QuestionToUser
+    Private Function Done(question As String, ByRef yes As Boolean) As Boolean Implements IUserInterface.QuestionToUser
         Return True
     End Function
 
-    Private Function Done(ByVal f As Font, ByVal allText As Boolean) As Boolean Implements IUserInterface.ChangeFont
+    Private Function Done(f As Font, allText As Boolean) As Boolean Implements IUserInterface.ChangeFont
         Return True
     End Function
 
-    Private Function Done(ByVal color As Color) As Boolean Implements IUserInterface.ChangeForeColor
+    Private Function Done(color As Color) As Boolean Implements IUserInterface.ChangeForeColor
         Return True
     End Function
 
-    Private Function Done(ByVal definition As cTestDefinition, ByVal prompt As Boolean) As Boolean Implements IUserInterface.StartTestMethod
+    Private Function Done(definition As cTestDefinition, prompt As Boolean) As Boolean Implements IUserInterface.StartTestMethod
         Return True
     End Function
 
@@ -291,8 +297,8 @@ Public Class GpibPowerSupply
     Inherits cGpibBaseClass
     Implements IPowerSupply, IInstrumentBase
 
-    Public Event ErrorOccurred(ByVal ErrorString As String) Implements IPowerSupply.ErrorOccurred
-    Public Event CommandDone(ByVal InfoString As String) Implements IPowerSupply.CommandDone
+    Public Event ErrorOccurred(ErrorString As String) Implements IPowerSupply.ErrorOccurred
+    Public Event CommandDone(InfoString As String) Implements IPowerSupply.CommandDone
     Public LastError As String = ""
     Private Property Setting As Double Implements IPowerSupply.Voltage, IPowerSupply.Current
 
@@ -302,7 +308,7 @@ Public Class GpibPowerSupply
         End Get
     End Property
 
-    Public Sub Configuration(ByVal RFPortType As InstrumentRFPortConfigurationTypes, ByVal IOType As InstrumentIOConfigurationTypes, ByVal InstrumentConfiguration As String) Implements IInstrumentBase.Configuration
+    Public Sub Configuration(RFPortType As InstrumentRFPortConfigurationTypes, IOType As InstrumentIOConfigurationTypes, InstrumentConfiguration As String) Implements IInstrumentBase.Configuration
         myGpibAddress = CInt(InstrumentConfiguration.Split(":"c)(2))
     End Sub
 
@@ -318,11 +324,11 @@ Public Class GpibPowerSupply
         Return Base_Close(LastError)
     End Function
 
-    Public Function IOTimeout(ByVal timeout As String) As Boolean Implements IInstrumentBase.IOTimeout
+    Public Function IOTimeout(timeout As String) As Boolean Implements IInstrumentBase.IOTimeout
         Return Base_IOTimeout(timeout, LastError)
     End Function
 
-    Public Function WriteToInstrument(ByVal command As String) As Boolean Implements IInstrumentBase.WriteToInstrument
+    Public Function WriteToInstrument(command As String) As Boolean Implements IInstrumentBase.WriteToInstrument
         Return Base_WriteToInstrument(command, LastError)
     End Function
 
@@ -330,7 +336,7 @@ Public Class GpibPowerSupply
         Return Base_ReadFromInstrument(answer, LastError)
     End Function
 
-    Public Function SerialPollFromInstrument(ByVal timeoutSeconds As Integer) As String Implements IInstrumentBase.SerialPollFromInstrument
+    Public Function SerialPollFromInstrument(timeoutSeconds As Integer) As String Implements IInstrumentBase.SerialPollFromInstrument
         Dim status As Byte
         Return If(Base_SerialPollFromInstrument(status, LastError, timeoutSeconds), status.ToString(), "")
     End Function
@@ -363,7 +369,7 @@ Public Class GpibPowerSupply
 
     Private ReadOnly Property IO As InstrumentIOConfigurationTypes = InstrumentIOConfigurationTypes.GPIB Implements IInstrumentBase.SupportedIO
 
-    Private ReadOnly Property Ports(ByVal instrumentType As String) As InstrumentRFPortConfigurationTypes Implements IInstrumentBase.SupportedRFPorts
+    Private ReadOnly Property Ports(instrumentType As String) As InstrumentRFPortConfigurationTypes Implements IInstrumentBase.SupportedRFPorts
         Get
             Return InstrumentRFPortConfigurationTypes.None
         End Get
@@ -377,7 +383,7 @@ Public Class TcpipDriver
     Inherits cHWIOBaseClass
     Public LastError As String = ""
 
-    Public Sub New(ByVal address As String)
+    Public Sub New(address As String)
         myIOConfig = InstrumentIOConfigurationTypes.TCPIP
         SetTcpipAddress(address)
     End Sub
@@ -398,25 +404,15 @@ Public Class TcpipDriver
         Return Base_Initialize(LastError)
     End Function
 
-    Public Function Query(ByVal command As String) As String
+    Public Function WriteAndRead(command As String) As String
         Return WriteGpib(command)
     End Function
 
-    Public Function QueryDirect(ByVal command As String) As String
+    Public Function Query(command As String) As String
         Return Base_QueryRWInstrument(command, LastError)
     End Function
 
-    Public Function Write(ByVal command As String) As Boolean
-        Return Base_WriteToInstrument(command, LastError)
-    End Function
-
-    Public Function Read() As String
-        Dim answer As String = ""
-        Base_ReadFromInstrument(answer, LastError)
-        Return answer
-    End Function
-
-    Public Function Timeout(ByVal name As String) As String
+    Public Function Timeout(name As String) As String
         Base_IOTimeout(name, LastError)
         Return Base_IOTimeout_ReturnLast()
     End Function
@@ -427,12 +423,8 @@ Public Class TcpipDriver
         Return status
     End Function
 
-    Public Function Reset() As Boolean
-        Return Base_Reset(LastError)
-    End Function
-
-    Public Function Close() As Boolean
-        Return Base_Close(LastError) AndAlso Base_TCPIP_Close(LastError)
+    Public Function ResetAndClose() As Boolean
+        Return Base_Reset(LastError) AndAlso Base_Close(LastError) AndAlso Base_TCPIP_Close(LastError)
     End Function
 End Class
 

@@ -11,6 +11,7 @@ Public Class RFPathCompensationTests
     Implements IDisposable
 
     Private ReadOnly mFolder As String = Path.Combine(Path.GetTempPath(), "rfpc-" & Guid.NewGuid().ToString("N"))
+    Private ReadOnly mGlobals As String() = {gsStartPath, gsCalFilePath, gsTestInstrumentPath}
 
     Public Sub New()
         Directory.CreateDirectory(mFolder)
@@ -20,6 +21,9 @@ Public Class RFPathCompensationTests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        gsStartPath = mGlobals(0)
+        gsCalFilePath = mGlobals(1)
+        gsTestInstrumentPath = mGlobals(2)
         Directory.Delete(mFolder, True)
     End Sub
 
@@ -27,7 +31,7 @@ Public Class RFPathCompensationTests
     ''' The simulated instruments, with a switch unit whose paths lose lossDb, under a configuration
     ''' name of their own (under the simulation configuration's name nothing is written).
     ''' </summary>
-    Private Shared Function SGOnly(ByVal lossDb As Double) As cRFPath_Compensation_Controller
+    Private Shared Function SGOnly(lossDb As Double) As cRFPath_Compensation_Controller
         guActiveInstrumentConfiguration = BenchConfiguration(BenchEntry("SA", SimDll, "GPIB0::20::INSTR"), BenchEntry("BT", SimDll, "127.0.0.1"),
             BenchEntry("SG_L", SimDll, "GPIB0::28::INSTR"), BenchEntry("SG_H", SimDll, "GPIB0::29::INSTR"),
             BenchEntry("SU", SimDll, "GPIB0::9::INSTR LOSS=" & lossDb), BenchEntry("PM", SimDll, "GPIB0::13::INSTR"))

@@ -13,6 +13,8 @@ Module Program
                 Return RunSample()
             Case "explorer"
                 Return OpenExplorer()
+            Case "rfpc"
+                Return RunRFPathCompensation(args)
             Case Else
                 Console.Error.WriteLine("usage: example run | explorer")
                 Return 2
