@@ -16,7 +16,7 @@ Module Program
             Case "rfpc"
                 Return RunRFPathCompensation(args)
             Case Else
-                Console.Error.WriteLine("usage: example run | explorer")
+                Console.Error.WriteLine("usage: example run | explorer | rfpc [reference] [path ...]")
                 Return 2
         End Select
     End Function
