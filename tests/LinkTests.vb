@@ -70,8 +70,10 @@ Public Class LinkTests
     End Sub
 
     Private Shared Function Command(link As CONTROL_HARDWARE, index As Integer) As cOutCommands
-        Return New cOutCommands With {.eControlHardware = link, .sCommandName = Commands(index, 0), .sCommandInHexStr = Commands(index, 1),
-            .sCommandResponseInHex = Commands(index, 2), .sResultStringInHex = "0x0000",
+        ' USB carries no H4 packet type byte (01 before a command, 04 before an event).
+        Dim cut As Integer = If(link = CONTROL_HARDWARE.HW_USB, 2, 0)
+        Return New cOutCommands With {.eControlHardware = link, .sCommandName = Commands(index, 0), .sCommandInHexStr = Commands(index, 1).Remove(2, cut),
+            .sCommandResponseInHex = Commands(index, 2).Remove(2, cut), .sResultStringInHex = "0x0000",
             .eCommandType = If(index = 9, COMMAND_TYPE.QUERYRESULTAPPENDED, COMMAND_TYPE.QUERY)}
     End Function
 
@@ -89,6 +91,11 @@ Public Class LinkTests
             Assert.True(edr_out_parameters.SendOutCommand(cmd, parameters), cmd.sCommandName)
             If i = 9 Then Assert.InRange(Convert.ToInt32(cmd.sResultStringInHex.Replace("-", ""), 16), 160, CInt(receiving.ElapsedMilliseconds / 0.625) + 2)
         Next
+    End Sub
+
+    <Fact>
+    Public Sub Usb()
+        SendDefaultCommands(CONTROL_HARDWARE.HW_USB)
     End Sub
 
     <Fact>
