@@ -14,6 +14,14 @@ pidfile=/run/sshd-outsim.pid
 bin=$(cd "$(dirname "$0")/../bin" && pwd)
 id "$user" >/dev/null 2>&1 || useradd -m -s /bin/sh "$user"
 echo "$user:$password" | chpasswd
+home=$(getent passwd "$user" | cut -d: -f6)
+# A checkout the account cannot reach: it gets its own copy of the tools and the OUT program.
+if ! su -s /bin/sh "$user" -c "test -x '$bin/hcitool' && test -r '$bin/../out/bin/OutSimulator.exe'"; then
+    mkdir -p "$home/stubs/out"
+    cp -r "$bin" "$home/stubs/" && cp -r "$bin/../out/bin" "$home/stubs/out/"
+    chown -R "$user" "$home/stubs"
+    bin=$home/stubs/bin
+fi
 ssh-keygen -A >/dev/null
 mkdir -p /run/sshd
 cat >$conf <<CONF
@@ -23,6 +31,6 @@ PidFile $pidfile
 UsePAM yes
 PasswordAuthentication yes
 KbdInteractiveAuthentication yes
-SetEnv PATH=$bin:/usr/local/bin:/usr/bin:/bin OUTSIM_STATE=$(getent passwd "$user" | cut -d: -f6)/outsim.state
+SetEnv PATH=$bin:/usr/local/bin:/usr/bin:/bin OUTSIM_STATE=$home/outsim.state
 CONF
 /usr/sbin/sshd -f $conf
