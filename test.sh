@@ -28,4 +28,6 @@ for _ in $(seq 50); do ss -ltn | grep -q ':7788 ' && break; sleep 0.2; done
 sh stubs/start-links.sh
 export PATH="$root/stubs/bin:$PATH" LD_PRELOAD="$root/stubs/lib/libptymodem.so"
 
-xvfb-run -a dotnet test --no-build -nologo LorroTro.sln
+set -o pipefail
+xvfb-run -a dotnet test --no-build -nologo LorroTro.sln | tee /dev/stderr |
+  sed -n 's/.*Failed: *\([0-9]*\), Passed: *\([0-9]*\), Skipped: *\([0-9]*\).*/\2 passed, \1 failed, \3 skipped/p'
