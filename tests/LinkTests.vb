@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Windows.Forms
 Imports System.Xml.Serialization
 
 ''' <summary>
@@ -140,20 +139,11 @@ Public Class LinkTests
     <Fact>
     Public Sub BtcliToolMissingIsPromptedThenOutError()
         WriteToolConfig("BTCLI_Config.xml", gsBtcliConfigPath, Path.Combine(Dir, "no-such-dir", "btcli"), Nothing)
-        Dim captions As New List(Of String)
-        ' Closes the message boxes shown meanwhile on this thread, keeping their captions.
-        Using timer As New Timer With {.Interval = 300}
-            AddHandler timer.Tick, Sub()
-                                       For Each f As Form In Application.OpenForms.Cast(Of Form).ToArray()
-                                           captions.Add(f.Text)
-                                           f.Close()
-                                       Next
-                                   End Sub
-            timer.Start()
+        Using closer As New ModalCloser()
             Dim ex = Assert.Throws(Of OUTException)(Function() edr_out_parameters.SendOutCommand(Command(CONTROL_HARDWARE.HW_BTCLI, 0)))
             Assert.Contains("BTCLI: Error: Unable to locate target launch file." & vbCrLf & "File not found: " & Path.Combine(Dir, "no-such-dir", "btcli"), ex.Message)
+            Assert.Equal({"MessageBoxForm: Failed to Launch"}, closer.Closed.ToArray())
         End Using
-        Assert.Equal({"Failed to Launch"}, captions.ToArray())
     End Sub
 
     <Fact>
