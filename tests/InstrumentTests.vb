@@ -200,7 +200,7 @@ End Class
 ''' A test case made for the simulation-only key or not, with the host's log window.
 ''' </summary>
 Friend Class LoaderCase
-    Inherits TestCaseBase
+    Inherits PlainTestCase
     Public ReadOnly UI As New ReportUI
 
     Public Sub New(simulationOnly As Boolean, configuration As cInstrumentConfiguration)
@@ -212,6 +212,13 @@ Friend Class LoaderCase
     Protected Overrides Function DoTestStep(TestStepIndex As Integer) As Boolean
         Return True
     End Function
+End Class
+
+''' <summary>
+''' A test case with no skip flags and no custom parameters; the tests' cases build on it.
+''' </summary>
+Friend MustInherit Class PlainTestCase
+    Inherits TestCaseBase
 
     Protected Overrides Sub SetSkiperFlags()
     End Sub

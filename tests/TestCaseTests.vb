@@ -132,7 +132,7 @@ End Class
 ''' sets the verdict from the count.
 ''' </summary>
 Friend Class CountingCase
-    Inherits TestCaseBase
+    Inherits PlainTestCase
     Public ReadOnly UI As New ReportUI
     Public ReadOnly States As New List(Of eState)
     Public Throws As Exception
@@ -169,26 +169,5 @@ Friend Class CountingCase
                 TestCaseVerdict = If(Packets = mWanted, bt_edr_base.Verdict.PASS, bt_edr_base.Verdict.FAIL)
         End Select
         Return True
-    End Function
-
-    Protected Overrides Sub SetSkiperFlags()
-    End Sub
-
-    Public Overrides ReadOnly Property TestGroup As eTestGroupType
-        Get
-            Return eTestGroupType.UN_SKIPABLE
-        End Get
-    End Property
-
-    Public Overrides Function GetCustomParameterLabel(ByVal Index As Integer) As String
-        Return ""
-    End Function
-
-    Public Overrides Function GetCustomParameterStrings(ByVal Index As Integer) As String()
-        Return {}
-    End Function
-
-    Public Overrides Function GetCustomParameterValue(ByVal Index As Integer, ByVal Value As Integer) As String
-        Return ""
     End Function
 End Class
