@@ -78,8 +78,9 @@ Public Class RegistryHandler
 			key = Registry.LocalMachine.OpenSubKey(REGISTRY_LOCATION, True)
 			key.SetValue(KeyName, KeyValue)
 		Catch ex As Exception
-			key.CreateSubKey(KeyName)
+			key = Registry.LocalMachine.CreateSubKey(REGISTRY_LOCATION)
 			key.SetValue(KeyName, KeyValue)
 		End Try
+		Return True
 	End Function
 End Class

@@ -99,12 +99,13 @@ Public Module ute_Globals
 #Region "Helpers"
     ''' <summary>
     ''' Two hex characters a byte; a leading "0x" and spaces are ignored. An X, the wildcard of
-    ''' the expected answers, reads as 0.
+    ''' the expected answers, reads as 0. An odd count of digits reads as if a leading 0 were written.
     ''' </summary>
     Public Function HexStringToByteArray(ByVal hex As String) As Byte()
         hex = hex.Replace(" ", "")
         If hex.StartsWith("0x", StringComparison.OrdinalIgnoreCase) Then hex = hex.Substring(2)
         hex = hex.Replace("X", "0").Replace("x", "0")
+        If hex.Length Mod 2 = 1 Then hex = "0" & hex
         Dim bytes(hex.Length \ 2 - 1) As Byte
         For i As Integer = 0 To bytes.Length - 1
             bytes(i) = Convert.ToByte(hex.Substring(2 * i, 2), 16)
