@@ -16,7 +16,7 @@ Public Class ExplorerTests
     Private mDialog As cOUT_Command_Definition_Dialog
 
     Public Sub New()
-        FormsTests.GiveConfigFiles(mFolder)
+        GiveConfigFiles(mFolder)
         Tree_Interface.buildInterfaceTreeNew()
     End Sub
 
@@ -25,6 +25,28 @@ Public Class ExplorerTests
         gsOutCode = ""
         Tree_Interface.buildInterfaceTreeNew()
         Directory.Delete(mFolder, True)
+    End Sub
+
+    ''' <summary>
+    ''' Points the link configuration paths and the tree folder at folder and writes each file
+    ''' there through the library's own save functions, so no dialog opens on a message box.
+    ''' </summary>
+    Private Shared Sub GiveConfigFiles(ByVal folder As String)
+        Directory.CreateDirectory(folder)
+        folder &= Path.DirectorySeparatorChar
+        gsTreeFolderPath = folder
+        gsBtcliConfigPath = folder & "BTCLI_Config.xml"
+        gsAdbConfigPath = folder & "ADB_Config.xml"
+        gsSSH_ConfigPath = folder & "SSH_Config.xml"
+        gsCSRUSB_ConfigPath = folder & "CSRUSB_Config.xml"
+        gsCSRSPI_ConfigPath = folder & "CSRSPI_Config.xml"
+        gsCSRUE_ConfigPath = folder & "CSRuEnergy_Config.xml"
+        WriteConfigurationToXml(gsBtcliConfigPath, New CommandInterface("btcli", "", 5))
+        WriteConfigurationToXml(gsAdbConfigPath, New CommandInterface("adb", "shell", 5))
+        SSH_Shell.SSH_SaveConfiguration("127.0.0.1", "outtest", "", True)
+        CSR_USB_Shell.USB_SaveConnectionString("")
+        CSR_USB_Shell.SPI_SaveConnectionString("")
+        CSR_USB_Shell.UE_SaveConnectionString("", "", "", 1)
     End Sub
 
     ''' <summary>

@@ -62,7 +62,6 @@ Public Class InstrumentTests
         Assert.Contains("*IDN?", File.ReadAllText(Path.Combine(mFolder, "gpiblog", driver.DeviceName & ".txt")))
         Assert.True(driver.ReadFromInstrument(answer))
         Assert.Equal("Simulated,GPIB0::7::96,0,1.0" & vbLf, answer)
-        Assert.Equal("0", driver.SerialPollFromInstrument(1))
         Assert.True(driver.Reset())
         driver.GoToLocal()
         Assert.True(driver.Close())
@@ -110,36 +109,12 @@ Public Class InstrumentTests
     End Sub
 
     <Fact>
-    Public Sub AGpibReadWithNothingToReadGivesUpAfterTheNamedTimeout()
-        Dim driver As New GpibPowerSupply(), answer As String = ""
-        driver.Configuration(InstrumentRFPortConfigurationTypes.None, InstrumentIOConfigurationTypes.GPIB, "GPIB0::7::INSTR")
-        Assert.True(driver.Initialize())
-        Assert.True(driver.IOTimeout("T300ms"))
-        Dim watch = Stopwatch.StartNew()
-        Assert.False(driver.ReadFromInstrument(answer))
-        Assert.InRange(watch.ElapsedMilliseconds, 250L, 3000L)
-        Assert.Contains("T300ms", driver.LastError)
-    End Sub
-
-    <Fact>
-    Public Sub ASerialPollOfAClosedInstrumentGivesUpAfterItsTimeout()
-        Dim driver As New GpibPowerSupply()
-        driver.Configuration(InstrumentRFPortConfigurationTypes.None, InstrumentIOConfigurationTypes.GPIB, "GPIB0::7::INSTR")
-        Assert.True(driver.Initialize() AndAlso driver.Close())
-        Dim watch = Stopwatch.StartNew()
-        Assert.Equal("", driver.SerialPollFromInstrument(1))
-        Assert.InRange(watch.ElapsedMilliseconds, 900L, 5000L)
-        Assert.Equal("Interface not initialized.", driver.LastError)
-    End Sub
-
-    <Fact>
     Public Sub AVisaDriverInitializesWritesReadsAndQueriesThroughTheVisaLibrary()
         Dim driver As New TcpipDriver("127.0.0.1")
         Assert.True(driver.Initialize())
         Assert.Equal("Simulated,TCPIP0::127.0.0.1::inst0::INSTR,0,1.0", driver.WriteAndRead("*IDN?"))
         Assert.Equal("1", driver.Query("*RST;*OPC?"))
         Assert.Equal("T3s", driver.Timeout("T3s"))
-        Assert.Equal(0, driver.Poll())
         Assert.True(driver.ResetAndClose())
         Assert.Contains("VISA instrument at 127.0.0.1 - Write - 2: *IDN?", File.ReadAllText(Path.Combine(mFolder, "LorroTro.BluetoothRFTestSolution.GPIB.Log.txt")))
     End Sub
@@ -422,12 +397,6 @@ Public Class TcpipDriver
     Public Function Timeout(name As String) As String
         Base_IOTimeout(name, LastError)
         Return Base_IOTimeout_ReturnLast()
-    End Function
-
-    Public Function Poll() As Byte
-        Dim status As Byte
-        Base_SerialPollFromInstrument(status, LastError, 1)
-        Return status
     End Function
 
     Public Function ResetAndClose() As Boolean

@@ -4,8 +4,9 @@ Imports WupiEngine
 
 ''' <summary>
 ''' A test case run as the host engine runs it (TestCaseBase.RunTestCase): what StartCurrentTestCase
-''' writes, the verdict each exception class of a step maps to, pause, resume and abort. Alone: a
-''' run sets gsOutputPath and its end closes the shared OUT link helpers (OnTestCaseEnd).
+''' writes and the graph it draws, the verdict each exception class of a step maps to, pause, resume
+''' and abort. Alone: a run sets gsOutputPath and its end closes the shared OUT link helpers
+''' (OnTestCaseEnd).
 ''' </summary>
 <Collection("Test case runs")>
 Public Class TestCaseTests
@@ -17,6 +18,7 @@ Public Class TestCaseTests
     Public Sub New()
         Directory.CreateDirectory(mFolder)
         gsOutputPath = mFolder
+        gfChartCopy = New cChartForm()   ' the host's chart window
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
@@ -46,6 +48,8 @@ Public Class TestCaseTests
         Assert.Matches("(?s)Test Started: .*Number of Packets: +3.*Final Verdict: PASS.*Test Completed: .*Test's Duration: 00:00:0\d", report)
         Dim parameters = File.ReadAllText(mFolder & "Parameters.txt")
         Assert.Matches("(?s)^Number of Packets: 3.*Packets counted: 3.*Final Verdict: PASS.*Test Completed: .*Test's Duration: 00:00:0\d", parameters)
+        Dim graph = DirectCast(gfChartCopy.Controls("C1Chart1"), C1.Win.C1Chart.C1Chart).ChartGroups(0).ChartData.SeriesList
+        Assert.Equal({3.0, 3.0}, {graph(0).Y(0), graph(1).Y(0)})   ' the count, and the limit line beside it
     End Sub
 
     ''' <summary>
@@ -129,7 +133,7 @@ End Class
 ''' <summary>
 ''' A tiny test case: step 0 reports the number of packets the test definition asks for, step 1
 ''' counts one packet a pass (m_Repeat holds it) or, given Throws, fails and throws it, step 2
-''' sets the verdict from the count.
+''' draws the count against the wanted number and sets the verdict from it.
 ''' </summary>
 Friend Class CountingCase
     Inherits PlainTestCase
@@ -165,6 +169,8 @@ Friend Class CountingCase
                 Thread.Sleep(5)
                 m_Repeat = Packets < mWanted
             Case 2
+                InitGraph(mWanted)
+                AddGraphValue(1, Packets)
                 ParametersFile_LogEntry("Packets counted", CStr(Packets))
                 TestCaseVerdict = If(Packets = mWanted, bt_edr_base.Verdict.PASS, bt_edr_base.Verdict.FAIL)
         End Select

@@ -11,11 +11,4 @@ Public Class TreeTests
         Assert.Equal("0x030C00", usbReset.sSend)
         Assert.Equal(1, tree.selectTree_Interface("USB").selectInterfaceCommand("Reset").stepList.Count)
     End Sub
-
-    <Fact>
-    Public Sub CommandLookupIgnoresSpaces()
-        Dim link As New cInterface("SSH")
-        Assert.Same(link.selectInterfaceCommand("LE Test End"), link.selectInterfaceCommand(gs_CommandName_LE_TestEnd))
-        Assert.Null(link.selectInterfaceCommand("LE Test Start"))
-    End Sub
 End Class

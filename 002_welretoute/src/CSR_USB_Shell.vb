@@ -55,14 +55,14 @@ Public Class CSR_USB_Shell
             ' per command. Each command therefore opens the connection again in its
             ' LoadParameters_TryConnect step.
             Try
-            Select Case rCommand.eControlHardware
-                Case CONTROL_HARDWARE.HW_CSRUSB
-                    CSR_TEDirect_USB_closeTestEngine(ihandle)
-                Case CONTROL_HARDWARE.HW_CSRSPI
-                    CSR_TEDirect_SPI_closeTestEngine(ihandle)
-                Case CONTROL_HARDWARE.HW_CSRuEnergy
-                    CSR_TEDirect_uEnergy_uetClose(ihandle_uE)
-            End Select
+                Select Case rCommand.eControlHardware
+                    Case CONTROL_HARDWARE.HW_CSRUSB
+                        CSR_TEDirect_USB_closeTestEngine(ihandle)
+                    Case CONTROL_HARDWARE.HW_CSRSPI
+                        CSR_TEDirect_SPI_closeTestEngine(ihandle)
+                    Case CONTROL_HARDWARE.HW_CSRuEnergy
+                        CSR_TEDirect_uEnergy_uetClose(ihandle_uE)
+                End Select
             Catch ' a dead service channel must not replace the command's own error
             End Try
             ihandle = 0 : ihandle_uE = IntPtr.Zero ' closed: the next connect step opens afresh
