@@ -25,7 +25,8 @@ Module Program
     ''' Points the library's paths at data\ beside the exe (the data files ship there), so a run
     ''' needs no rights outside it. The OUT is "SampleOUT": its parameter file is
     ''' data\SampleOUT\SampleOUT.xml and its command file data\SampleOUTOutCommands.xml, copied
-    ''' from the default command file data\OutCommands.xml when missing.
+    ''' from the default command file data\OutCommands.xml when missing. The OUT command tree, whose
+    ''' steps the links send, is loaded once (defaults built and saved on first use).
     ''' </summary>
     Private Sub ConfigureHost()
         Dim data As String = AppDomain.CurrentDomain.BaseDirectory & "data\"
@@ -48,17 +49,16 @@ Module Program
         gs_PowerClassLEStringOutput = "Class 1"     ' as SampleOUT.xml says (OutPowerClassLE_One)
         Dim outCommandFile As String = gsOutputPath & gsOutCode & gsOutSample & gsDefaultOutCmdFileName
         If Not File.Exists(outCommandFile) Then File.Copy(gsOutputPath & gsDefaultOutCmdFileName, outCommandFile)
+        Tree_Interface.loadInterfaceTreeFromFile()
         gfChart = New cChartForm()
         gfChartCopy = New cChartForm()
     End Sub
 
     ''' <summary>
-    ''' Opens the Automation Explorer as the host does: the OUT command tree loaded (defaults built
-    ''' and saved on first use), then the dialog, modal.
+    ''' Opens the Automation Explorer as the host does: the dialog on the OUT command tree, modal.
     ''' </summary>
     Private Function OpenExplorer() As Integer
         ConfigureHost()
-        Tree_Interface.loadInterfaceTreeFromFile()
         Dim dialog As New cOUT_Command_Definition_Dialog(cOUT_Command_Definition_Dialog.HW_USB, False)
         dialog.ShowDialog()
         Return 0
