@@ -149,6 +149,19 @@ Public Class ExplorerTests
     End Sub
 
     <Fact>
+    Public Sub ACommandWhoseFirstStepFailsStaysFailedWhenALaterStepPasses()
+        Open()
+        Dim usbReset As cCommand = Tree_Interface.tree.selectTree_Interface("USB").selectInterfaceCommand(0)
+        usbReset.stepList.Add(New cStep With {.sSend = "0x030C00", .sReceive = "0x0EXXXXXXXX00"})
+        SelectRow(2, 1)
+        SelectRow(2, 0)                          ' the step table now holds both steps
+        Box("Receive").Text = "0x0F"             ' the first step expects another answer
+        Click("Button_Test")
+        Assert.Equal("red", Mark(0))
+        Assert.Equal(2, usbReset.iStatus)
+    End Sub
+
+    <Fact>
     Public Sub StepsAreAddedAndDeletedExceptOnUsbAndSerialHci()
         Open()
         Click("Button_Row_Add")

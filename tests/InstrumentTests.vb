@@ -55,11 +55,12 @@ Public Class InstrumentTests
         Directory.CreateDirectory(Path.Combine(mFolder, "gpiblog"))
         cGpibBaseClass.SaveGPIBLog = True
         Try
+            Assert.True(driver.WriteToInstrument("*CLS"))
             Assert.True(driver.WriteToInstrument("*IDN?"))
         Finally
             cGpibBaseClass.SaveGPIBLog = False
         End Try
-        Assert.Contains("*IDN?", File.ReadAllText(Path.Combine(mFolder, "gpiblog", driver.DeviceName & ".txt")))
+        Assert.Matches("(?s)\*CLS.*\*IDN\?", File.ReadAllText(Path.Combine(mFolder, "gpiblog", driver.DeviceName & ".txt")))
         Assert.True(driver.ReadFromInstrument(answer))
         Assert.Equal("Simulated,GPIB0::7::96,0,1.0" & vbLf, answer)
         Assert.True(driver.Reset())
@@ -111,8 +112,11 @@ Public Class InstrumentTests
     <Fact>
     Public Sub AVisaDriverInitializesWritesReadsAndQueriesThroughTheVisaLibrary()
         Dim driver As New TcpipDriver("127.0.0.1")
+        Assert.True(driver.Supports(InstrumentIOConfigurationTypes.TCPIP))
+        Assert.False(driver.Supports(InstrumentIOConfigurationTypes.GPIB))
         Assert.True(driver.Initialize())
         Assert.Equal("Simulated,TCPIP0::127.0.0.1::inst0::INSTR,0,1.0", driver.WriteAndRead("*IDN?"))
+        Assert.False(driver.Read())              ' nothing is pending: the read times out
         Assert.Equal("1", driver.Query("*RST;*OPC?"))
         Assert.Equal("T3s", driver.Timeout("T3s"))
         Assert.True(driver.ResetAndClose())
@@ -392,6 +396,14 @@ Public Class TcpipDriver
 
     Public Function Query(command As String) As String
         Return Base_QueryRWInstrument(command, LastError)
+    End Function
+
+    Public Function Read() As Boolean
+        Return Base_ReadFromInstrument("", LastError)
+    End Function
+
+    Public Function Supports(io As InstrumentIOConfigurationTypes) As Boolean
+        Return isIOSupported(io)
     End Function
 
     Public Function Timeout(name As String) As String

@@ -129,6 +129,13 @@ Public Class LinkTests
     End Sub
 
     <Fact>
+    Public Sub SerialTextAnswerIsComparedWithItsByteTagsFilledIn()
+        Dim cmd As New cOutCommands With {.eControlHardware = CONTROL_HARDWARE.HW_RS232, .sCommandName = "Reset", .eCommandType = COMMAND_TYPE.QUERY,
+            .sCommandInHexStr = "reset<H0D><H0A>", .sCommandResponseInHex = "OK<H0D><H0A>", .sResultStringInHex = "0x0000"}
+        Assert.True(edr_out_parameters.SendOutCommand(cmd, New cOutParameterSet()))
+    End Sub
+
+    <Fact>
     Public Sub TwoWireAnswerMismatchIsOutError()
         Dim cmd As cOutCommands = Command(CONTROL_HARDWARE.HW_TwoWire, 0)
         cmd.sCommandResponseInHex = "0x8XXX"    ' a reset answers 0x0000

@@ -71,6 +71,27 @@ Public Class RFPathCompensationTests
     End Sub
 
     <Fact>
+    Public Sub WithoutTheHighFrequencyGeneratorTheRunGoesOnToThePaths()
+        Dim rfpc = SGOnly(0), messages As New List(Of String)
+        guActiveInstrumentConfiguration.Instruments(3).InstrumentName = "SG_H unused"    ' none configured
+        AddHandler rfpc.RFPath_Compensation_Execution_Message, Sub(m, r) messages.Add(m)
+        Using answers As New DialogAnswers(DialogResult.Cancel)
+            rfpc.Execute(False)
+            Assert.StartsWith("cRFPath_Compensation_Dialog1: ", answers.Answered(0))
+        End Using
+        Assert.Contains("WARNING: Could not load High Frequency Signal Generator, Path Compensation for corresponding paths will not be performed!", messages)
+    End Sub
+
+    <Fact>
+    Public Sub EachPathDependsOnThePathsItNamesOnly()
+        For Each path In {RFPath.BT, RFPath.OUT_BT_A}
+            Dim compensation As New cRFPath_Compensation With {._RFPath = path}
+            compensation.Initialize_Default()
+            Assert.Equal(compensation.Dependencies_String, String.Join("; ", compensation.Dependencies.Select(Function(d) d.ToString())))
+        Next
+    End Sub
+
+    <Fact>
     Public Sub ADeviationBeyondTheToleranceShowsTheErrorPopupAndAbortWritesNothing()
         Dim rfpc = SGOnly(gdPathComp_MaxRefDiff + 1)
         Using answers As New DialogAnswers(DialogResult.OK, DialogResult.Cancel)
@@ -93,10 +114,18 @@ Public Class RFPathCompensationTests
         For i As Integer = 0 To outSA.Length - 1
             outSA._RFPath_Compensation_Data(i).Current = (2400 - outSA._RFPath_Compensation_Data(i).Frequency) / 10
         Next
-        Using writer As New StreamWriter(outSA.FileName)
-            Dim serializer As New XmlSerializer(GetType(cRFPath_Compensation))
-            serializer.Serialize(writer, outSA)
-        End Using
+        Dim write = Sub()
+                        Using writer As New StreamWriter(outSA.FileName)
+                            Dim serializer As New XmlSerializer(GetType(cRFPath_Compensation))
+                            serializer.Serialize(writer, outSA)
+                        End Using
+                    End Sub
+        write()
+        Assert.Equal(4.1, tc.fnGetLoss_OUT_SA(New cRFPath_Compensation_Controller(True), 2441), 6)
+
+        ' A file of a narrower span (from 2410 MHz): its points are still read.
+        outSA._RFPath_Compensation_Data = outSA._RFPath_Compensation_Data.Skip(10).ToArray()
+        write()
         Assert.Equal(4.1, tc.fnGetLoss_OUT_SA(New cRFPath_Compensation_Controller(True), 2441), 6)
     End Sub
 End Class

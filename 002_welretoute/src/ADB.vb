@@ -258,10 +258,11 @@ Public Class ADB
             waitTimerElapsed = False
 
             ' Every ">" is stripped, so "<WAIT,3>" gives 3 and a 3000 ms timer. Any other text
-            ' left in the string fails the parse and throws. Zero or negative seconds make the
-            ' Timer constructor throw ArgumentException, and values above 2,147,483 overflow
-            ' the Integer multiplication.
+            ' left in the string fails the parse and throws. Zero seconds do not wait; negative
+            ' seconds make the Timer constructor throw ArgumentException, and values above
+            ' 2,147,483 overflow the Integer multiplication.
             If Integer.TryParse(sDelay, waitValue) Then
+                If waitValue = 0 Then Return True
 
                 'Timer where elapsed time is in ms (waitValue is in seconds)
                 waitTimer = New Timers.Timer(waitValue * 1000)
@@ -514,6 +515,12 @@ Public Class ADB
 
         While (found = False)
 
+            ' Each pass reads what the tool has written since; a pass that gets nothing within the
+            ' tool's timeout ends the wait.
+            Dim received As String = CommandLineInterface.ReadResponse("")
+            If received = "" Then Exit While
+            buffer &= received
+
             'Debug
             WriteToLog("Stage 2 ADB: Receive Response: " & buffer)
 
@@ -581,10 +588,11 @@ Public Class ADB
                 Case 2
                     WriteToLog(" Found: " & line)
                     stBuffer(2) = line ' found Command Completed: pattern id = 2
-                    response = 2
-                Case 4
+                    response = 3
+                Case 3
                     WriteToLog(" Found: " & line)
                     stBuffer(3) = line ' pattern id = 3
+                    response = 4
                 Case Else
 
             End Select
@@ -593,10 +601,10 @@ Public Class ADB
         ' Result may comes with command response earlier, check all our response again
         Dim stLine As String
         ' A slot containing "0E" wins over the default slot 2. Slots are checked in order from
-        ' 0 to 3.
+        ' 0 to 3; a slot no line reached stays Nothing and is passed over.
         For Each stLine In stBuffer
             WriteToLog("Response Check: for 0E: " & stLine)
-            If (stLine.Contains("0E")) Then
+            If (stLine IsNot Nothing AndAlso stLine.Contains("0E")) Then
                 ' since above response comes with "0x" string for hex keyword => need to remove the space too
                 Return stLine.Replace(" ", "")
             End If
@@ -722,8 +730,11 @@ Public Class ADB
         Dim serializer As New System.Xml.Serialization.XmlSerializer(GetType(CommandInterface))
         Dim fs As New FileStream(sConfigFile, FileMode.Open)
 
-        config = CType(serializer.Deserialize(fs), CommandInterface)
-        fs.Close()
+        Try
+            config = CType(serializer.Deserialize(fs), CommandInterface)
+        Finally
+            fs.Close()
+        End Try
 
         Try
             ' Equals is case sensitive, so only "DIRECT" in upper case selects direct mode.

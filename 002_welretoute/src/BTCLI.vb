@@ -179,7 +179,8 @@ Public Class BTCLI
             waitTimerElapsed = False
 
             If Integer.TryParse(waitparse, waitTime) Then
-                ' Zero or negative seconds make the Timer constructor throw.
+                ' Zero seconds do not wait; negative seconds make the Timer constructor throw.
+                If waitTime = 0 Then Return True
                 waitTimer = New System.Timers.Timer(waitTime * 1000)
                 ' A one-shot timer turns itself off after firing, which ends the loop in
                 ' waitOnTimer.
@@ -375,8 +376,9 @@ Public Class BTCLI
 
             Console.WriteLine("Response: " & response)
 
-            ' Takes the four hex characters after "num_packets:0x" as the result.
-            If response.Length >= 18 Then
+            ' Takes the four hex characters after "num_packets:0x" as the result; a response
+            ' without that marker fails.
+            If response.Length >= 18 And response.Contains("num_packets:0x") Then
                 ' Format & Flags: ACL
                 ' handle:         0x1234
                 ' connection:     HCI connection
@@ -462,8 +464,12 @@ Public Class BTCLI
         ' The stream is closed before launch so that the file can be truncated and written again
         ' after a successful start.
         Dim file As New FileStream(sConfigFile, FileMode.Open) 'Stream of file
-        Dim launchexe As CommandInterface = CType(reader.Deserialize(file), CommandInterface)
-        file.Close()
+        Dim launchexe As CommandInterface
+        Try
+            launchexe = CType(reader.Deserialize(file), CommandInterface)
+        Finally
+            file.Close()
+        End Try
         Try
 
             If CommandLineInterface.initialize(launchexe.FileName, launchexe.Arguments) Then
@@ -494,7 +500,9 @@ Public Class BTCLI
             Msg = Msg.Replace("<INTERFACE>", "BTCLI")
             Throw New OUTException(Msg)
         Catch exe As Exception
+            ' The dialog blocks until it is dismissed, and only then does the exception go on.
             MessageBox.Show("Failed to launch target Command Line Interface program: " & launchexe.FileName & " " & launchexe.Arguments, "Failed to Launch", MessageBoxButtons.OK, MessageBoxIcon.Error, MessageBoxDefaultButton.Button1, 0, False)
+            Throw exe
         End Try
     End Sub
 

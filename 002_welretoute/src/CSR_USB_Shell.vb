@@ -17,6 +17,7 @@ Public Class CSR_USB_Shell
         ' The NetTcpBinding constructor that takes a name reads that binding from the application
         ' configuration file, so "customTcpBinding" must be defined there. The port in addy must
         ' match the service's listener.
+        If _Scf IsNot Nothing Then _Scf.Abort() ' the factory of a channel being replaced
         _Scf = New ChannelFactory(Of LorroTro.AutomationInterface.Contract.IAutomationInterfaceService)(New ServiceModel.NetTcpBinding("customTcpBinding"), addy)
         _ServiceChannel = _Scf.CreateChannel
         _ServiceChannel.Initialize()
@@ -215,9 +216,9 @@ Public Class CSR_USB_Shell
         If IO.File.Exists(gsCSRUSB_ConfigPath) Then
             ' FileShare.Delete lets the save routine delete the file while a stream on it is still
             ' open.
-            Dim fs As New IO.FileStream(gsCSRUSB_ConfigPath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Delete)
-            configuration = CType(configurationSerializer.Deserialize(fs), CSR_USB_Config)
-            fs.Close()
+            Using fs As New IO.FileStream(gsCSRUSB_ConfigPath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Delete)
+                configuration = CType(configurationSerializer.Deserialize(fs), CSR_USB_Config)
+            End Using
         Else
             ' The message box blocks until it is dismissed. The returned value is then the
             ' ConnectionString of a new CSR_USB_Config.
@@ -366,9 +367,9 @@ Public Class CSR_USB_Shell
                     ' A second 150 ms wait, this time between stopping the test and reading the
                     ' count.
                     System.Threading.Thread.Sleep(150)
-                    ' This call's return value is discarded; the status checked below is the one
-                    ' from the stop call above.
-                    CSR_TEDirect_SPI_hqGetBleRxPktCount(ihandle, usbTimeout, directModePacketCount)
+                    ' After a successful stop the status checked below is that of the count, so a
+                    ' count that cannot be read fails the command.
+                    If status = SPI_OK Then status = CSR_TEDirect_SPI_hqGetBleRxPktCount(ihandle, usbTimeout, directModePacketCount)
                     rCommand.sResultStringInHex = UintToHexString(directModePacketCount)
                     sDebugModeLastReceived &= vbNewLine & "Status: " & status.ToString() & ", Packets: " & directModePacketCount.ToString() & ": " & SPI_ReturnErrorMessage(status)
 
@@ -433,9 +434,9 @@ Public Class CSR_USB_Shell
 
         ' Get connection String that was stored last in the Coonfiguration File.
         If IO.File.Exists(gsCSRSPI_ConfigPath) Then
-            Dim fs As New IO.FileStream(gsCSRSPI_ConfigPath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Delete)
-            configuration = CType(configurationSerializer.Deserialize(fs), CSR_SPI_Config)
-            fs.Close()
+            Using fs As New IO.FileStream(gsCSRSPI_ConfigPath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Delete)
+                configuration = CType(configurationSerializer.Deserialize(fs), CSR_SPI_Config)
+            End Using
         Else
             MessageBox.Show("Config File not found: " + gsCSRSPI_ConfigPath + ". Please set the input values.", "File not found", MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions), False)
             configuration = New CSR_SPI_Config
@@ -639,9 +640,10 @@ Public Class CSR_USB_Shell
                                                     directModePacketCount, _
                                                     rfChannelsTxLen, _
                                                     rfChannelsPayload)
-                    ' Results are read before the stop call. status then holds only the stop
-                    ' call's result, and that is the one checked below.
-                    status = CSR_TEDirect_uEnergy_uetRadStop(ihandle_uE)
+                    ' Results are read before the stop call. The test is stopped either way, and
+                    ' the status checked below is the first failure of the two calls.
+                    Dim stopStatus As Integer = CSR_TEDirect_uEnergy_uetRadStop(ihandle_uE)
+                    If status = UET_OK Then status = stopStatus
                     rCommand.sResultStringInHex = UintToHexString(directModePacketCount)
                     sDebugModeLastReceived &= vbNewLine & "Test End: " & status.ToString() & ", Packets: " & directModePacketCount.ToString() & ": " & UE_ReturnErrorMessage(status)
 
@@ -710,9 +712,9 @@ Public Class CSR_USB_Shell
 
         ' Get connection String that was stored last in the Coonfiguration File.
         If IO.File.Exists(CSRUE_transxml_path) Then
-            Dim fs As New IO.FileStream(CSRUE_transxml_path, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Delete)
-            configuration = CType(configurationSerializer.Deserialize(fs), CSR_uEnergy_Config)
-            fs.Close()
+            Using fs As New IO.FileStream(CSRUE_transxml_path, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.Delete)
+                configuration = CType(configurationSerializer.Deserialize(fs), CSR_uEnergy_Config)
+            End Using
         Else
             MessageBox.Show("Config File not found: " + CSRUE_transxml_path + ". Please set the input values.", "File not found", MessageBoxButtons.OK, MessageBoxIcon.Hand, MessageBoxDefaultButton.Button1, CType(0, MessageBoxOptions), False)
             configuration = New CSR_uEnergy_Config

@@ -265,7 +265,8 @@ Public Class CommandLineInterface
 
         'seek till delimiter for format types
         parsingVarStartIndexOf = stepItem_sReceiveStringDelimited.IndexOf(sResultStringFormatEndicator)
-        stepItem_sReceive_ResultFormat = stepItem_sReceiveStringDelimited.Substring(0, parsingVarStartIndexOf)
+        ' The options follow the comma after "<RESULT" ("<RESULT,4>" gives "4").
+        stepItem_sReceive_ResultFormat = stepItem_sReceiveStringDelimited.Substring(0, parsingVarStartIndexOf).TrimStart(","c)
         endingIndicators = ""
         If stepItem_sReceiveStringDelimited.Length() - 1 > parsingVarStartIndexOf Then
             endingIndicators = stepItem_sReceiveStringDelimited.Substring(parsingVarStartIndexOf + 1, stepItem_sReceiveStringDelimited.Length() - parsingVarStartIndexOf - 1)
@@ -324,10 +325,13 @@ Public Class CommandLineInterface
         stepItem_sReceiveStringDelimited = stepItem_Receive.Substring(responseFlagStartIndexOf + sResultStringFormatIndicator.Length(),
                                                                       stepItem_Receive.Length() - responseFlagStartIndexOf - sResultStringFormatIndicator.Length())
         endingIndicatorStartIndexOf = stepItem_sReceiveStringDelimited.IndexOf(sResultStringFormatEndicator)
-        stepItem_sReceiveStringDelimited = stepItem_sReceiveStringDelimited.Substring(0, endingIndicatorStartIndexOf)
-        ' This is now an index into stepItem_Receive just past ">". Example: "VAL: <RESULT,4,H>
-        ' OK" gives options ",4,H" and index 17, where " OK" starts.
-        endingIndicatorStartIndexOf = endingIndicatorStartIndexOf + responseFlagStartIndexOf + sResultStringFormatIndicator.Length() + sResultStringFormatEndicator.Length()
+        ' Without a ">" after "<RESULT" the index stays -1 for the check below.
+        If endingIndicatorStartIndexOf <> -1 Then
+            stepItem_sReceiveStringDelimited = stepItem_sReceiveStringDelimited.Substring(0, endingIndicatorStartIndexOf)
+            ' This is now an index into stepItem_Receive just past ">". Example: "VAL: <RESULT,4,H>
+            ' OK" gives options ",4,H" and index 17, where " OK" starts.
+            endingIndicatorStartIndexOf = endingIndicatorStartIndexOf + responseFlagStartIndexOf + sResultStringFormatIndicator.Length() + sResultStringFormatEndicator.Length()
+        End If
 
         If responseFlagStartIndexOf = -1 Or Not endingIndicatorStartIndexOf <> -1 Then
             Throw New GenericException(sGenericInterface + ": Error: Failed to parse response flags for Interface: " + sGenericInterface + " " + sGenericCommand + " Step: " + sGenericStep + vbCrLf + "Sent: " + sGenericSent + vbCrLf + "Expected: " + stepItem_Receive + vbCrLf + "Received: " + outputtedstring + vbCrLf + "Unable to locate required flag indicators in the Expected response: """ + sResultStringFormatIndicator + """ and """ + sResultStringFormatEndicator + """")
@@ -539,7 +543,8 @@ Public Class CommandLineInterface
     ''' <summary>
     ''' Errors in each stage are swallowed, and both loaded flags are cleared at the end. For ADB
     ''' the current process is closed first, then adb is started with "kill-server" and that process
-    ''' is closed in turn.
+    ''' is closed in turn. The saved arguments and timeout stay those of the session, so a relaunch
+    ''' starts the session again.
     ''' </summary>
     Public Shared Sub Uninitialize()
         Try
@@ -550,7 +555,9 @@ Public Class CommandLineInterface
                 ' without end.
                 bADBLoaded = False
                 Uninitialize()
+                Dim sessionArguments As String = currentArguments, sessionTimeout As Integer = currentTimeout
                 initialize(currentFilename, "kill-server")
+                currentArguments = sessionArguments : currentTimeout = sessionTimeout
             End If
             _inputStreamWriter.Close()
             RemoveHandler commandInterfaceProcess.OutputDataReceived, AddressOf DataAvailableToRead

@@ -45,10 +45,10 @@ Public Class ConfigFileInterface
 
         If (File.Exists(sConfigFile) = True) Then
             Dim retRead As CommandInterface
-            Dim myFileStream1 As New FileStream(sConfigFile, FileMode.Open, FileAccess.Read, FileShare.Delete)
-            ' DTDs are refused and no external resources are resolved while reading.
-            retRead = reader.Deserialize(XmlReader.Create(myFileStream1, New XmlReaderSettings With {.DtdProcessing = DtdProcessing.Prohibit, .XmlResolver = Nothing}))
-            myFileStream1.Close()
+            Using myFileStream1 As New FileStream(sConfigFile, FileMode.Open, FileAccess.Read, FileShare.Delete)
+                ' DTDs are refused and no external resources are resolved while reading.
+                retRead = reader.Deserialize(XmlReader.Create(myFileStream1, New XmlReaderSettings With {.DtdProcessing = DtdProcessing.Prohibit, .XmlResolver = Nothing}))
+            End Using
             tempCmmdInter = retRead
 
         Else

@@ -136,17 +136,19 @@ Public Class ConfigureCSRuEnergy_FileInterface
         End If
 
         statusCode = CSR_USB_Shell.CSR_TEDirect_uEnergy_uetOpen(Me.ComboBox_uEnergy_Transport.Text, tmpCsKey, handle)
-        ' A handle of 0 means the open failed, so no firmware is sent.
-        If handle <> 0 Then
-            ' The cache combo is editable, so any text that is not a whole number from 0 to 255
-            ' makes Byte.Parse throw.
-            cacheLevel = Byte.Parse(Me.ComboBox_csCache.Text)
-            statusCode = CSR_USB_Shell.CSR_TEDirect_uEnergy_uetLoadPtFirmware(handle, Me.TextBox_uEnergy_FirmwareFile.Text, cacheLevel)
-            MessageBox.Show(Me, "Upload firmware file complete. Status: " & statusCode.ToString, "LorroTro Automation Explorer")
-        End If
-
-        ' Close is called even when the handle is still 0.
-        statusCode = CSR_USB_Shell.CSR_TEDirect_uEnergy_uetClose(handle)
+        Try
+            ' A handle of 0 means the open failed, so no firmware is sent.
+            If handle <> 0 Then
+                ' The cache combo is editable, so any text that is not a whole number from 0 to 255
+                ' makes Byte.Parse throw.
+                cacheLevel = Byte.Parse(Me.ComboBox_csCache.Text)
+                statusCode = CSR_USB_Shell.CSR_TEDirect_uEnergy_uetLoadPtFirmware(handle, Me.TextBox_uEnergy_FirmwareFile.Text, cacheLevel)
+                MessageBox.Show(Me, "Upload firmware file complete. Status: " & statusCode.ToString, "LorroTro Automation Explorer")
+            End If
+        Finally
+            ' Close is called even when the handle is still 0, and when the upload threw.
+            statusCode = CSR_USB_Shell.CSR_TEDirect_uEnergy_uetClose(handle)
+        End Try
     End Sub
 
     Private Sub Button_uEnergy_Test_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_uEnergy_Test.Click

@@ -80,7 +80,7 @@ Public Class SSH_Shell
 
     Public Shared Function SSH_CheckValues(ByVal IPAddress As String) As String
         Dim blockRange As String = "(25[0-5]|2[0-4][0-9]|1[0-9][0-9]|[1-9][0-9]|[0-9])"
-        Dim IPPattern As String = blockRange + "\." + blockRange + "\." + blockRange + "\." + blockRange
+        Dim IPPattern As String = "^" + blockRange + "\." + blockRange + "\." + blockRange + "\." + blockRange + "$"
         Dim regIPPattern As New System.Text.RegularExpressions.Regex(IPPattern)
 
         Dim m As Match = regIPPattern.Match(IPAddress)
@@ -230,8 +230,9 @@ Public Class SSH_Shell
 
             If Integer.TryParse(waitTimerValueString, waitTimerValue) Then
 
-                ' The value is whole seconds, e.g. "<WAIT,5>" gives a 5000 ms timer. The timer
-                ' rejects a zero or negative interval.
+                ' The value is whole seconds, e.g. "<WAIT,5>" gives a 5000 ms timer; "<WAIT,0>"
+                ' does not wait. The timer rejects a negative interval.
+                If waitTimerValue = 0 Then Return True
                 waitTimer = New Timers.Timer(waitTimerValue * 1000)
                 waitTimer.AutoReset = False
 
@@ -365,6 +366,7 @@ Friend Class HW_SSH
         ' Recorded before connecting. SSH_ConnectedAlready also requires a live connection, so
         ' settings from a failed attempt never count as a match.
         currentSSHConfiguration = configuration
+        Uninitialize()    ' the session this one replaces
 
         Try
             passwordAuth = New Renci.SshNet.PasswordAuthenticationMethod(configuration.Username, configuration.Password)
@@ -426,9 +428,9 @@ Friend Class HW_SSH
         ' RunCommand runs each string on its own exec channel, so a working directory or variables
         ' set by one step do not carry into the next. Only standard output comes back in Result;
         ' text on standard error is not part of the reply.
-        Dim command As Renci.SshNet.SshCommand = sshConnection.RunCommand(sendString)
-
-        Return command.Result
+        Using command As Renci.SshNet.SshCommand = sshConnection.RunCommand(sendString)
+            Return command.Result
+        End Using
     End Function
 
     Friend Shared Sub Uninitialize()

@@ -37,9 +37,9 @@ Public Module Tree_Interface
         If System.IO.File.Exists(fullPathName) Then
             'This file exists, so load the file.
             Dim serializer_Tree As New XmlSerializer(GetType(TreeItem), New System.Type() {GetType(cStep)})
-            Dim stream_Tree As New System.IO.FileStream(fullPathName, IO.FileMode.Open)
-            tree = serializer_Tree.Deserialize(stream_Tree)
-            stream_Tree.Close()
+            Using stream_Tree As New System.IO.FileStream(fullPathName, IO.FileMode.Open)
+                tree = serializer_Tree.Deserialize(stream_Tree)
+            End Using
 
             ' A different VersionKey discards the loaded file entirely. buildInterfaceTreeNew also
             ' saves, so user edits in the old file are overwritten.
@@ -65,9 +65,9 @@ Public Module Tree_Interface
             If System.IO.File.Exists(fileLocation) Then
                 'This file exists, so load the file.
                 Dim serializer_Tree As New XmlSerializer(GetType(TreeItem), New System.Type() {GetType(cStep)})
-                Dim stream_Tree As New System.IO.FileStream(fileLocation, IO.FileMode.Open)
-                tree = serializer_Tree.Deserialize(stream_Tree)
-                stream_Tree.Close()
+                Using stream_Tree As New System.IO.FileStream(fileLocation, IO.FileMode.Open)
+                    tree = serializer_Tree.Deserialize(stream_Tree)
+                End Using
                 If tree.interfaceList.Length <> cOUT_Command_Definition_Dialog.InterfaceNameList.Length Then
                     buildInterfaceTree_UpdateMissingInterfaces()
                 End If

@@ -174,17 +174,17 @@ Partial Public Class bt_edr_base
         Next
         i = 0
         ' The edges are the samples just outside the first and last crossing of 3 below the
-        ' maximum. With a maximum of 0 the threshold is -3. The width is a time difference and
-        ' the result is always True.
+        ' maximum, or the trace's own ends where the burst reaches them. With a maximum of 0 the
+        ' threshold is -3. The width is a time difference and the result is always True.
         Do Until TheTrace(i).PowerLevel > MaxPower - 3
             i += 1
         Loop
-        StartTime = TheTrace(i - 1).TimeStamp
+        StartTime = TheTrace(Math.Max(i - 1, 0)).TimeStamp
         i = UBound(TheTrace, 1)
         Do Until TheTrace(i).PowerLevel > MaxPower - 3
             i -= 1
         Loop
-        StopTime = TheTrace(i + 1).TimeStamp
+        StopTime = TheTrace(Math.Min(i + 1, UBound(TheTrace, 1))).TimeStamp
         BandWidth = StopTime - StartTime
         Peak = MaxPower
         Return True

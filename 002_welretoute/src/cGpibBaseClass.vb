@@ -230,8 +230,8 @@ Partial Public MustInherit Class cGpibBaseClass
             Return CalibrationResult.crFAILED
         End Try
 
-        ' Zero or any negative value counts as a pass.
-        If CInt(response) <= 0 Then
+        ' Only 0 counts as a pass; any other value is an error code.
+        If CInt(response) = 0 Then
             Return CalibrationResult.crPASSED
         Else
             Return CalibrationResult.crFAILED
@@ -389,7 +389,7 @@ Partial Public MustInherit Class cGpibBaseClass
         Dim GPIBbin As IO.StreamWriter
 
         Try
-            If IO.File.Exists(gsStartPath & "\gpiblog\gpib.txt") Then  ' If file already exists
+            If IO.File.Exists(gsStartPath & "\gpiblog\" & Instrument & ".txt") Then  ' If file already exists
                 GPIBbin = IO.File.AppendText(gsStartPath & "\gpiblog\" & Instrument & ".txt")
                 GPIBbin.WriteLine(System.DateTime.Now.ToString & ": " & GpibString)
                 GPIBbin.Flush()

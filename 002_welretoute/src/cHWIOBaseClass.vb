@@ -64,7 +64,7 @@ Partial Public MustInherit Class cHWIOBaseClass
     ''' <returns>Boolean value indicating success/failure of initialization</returns>
     Protected Overloads Function Base_GPIBInitialize(ByRef ErrorString As String, ByVal SecondaryAddress As Integer) As Boolean
 
-        Dim IDNString As String
+        Dim IDNString As String = ""
         ' Secondary addresses are passed to NI-488.2 as 96 plus the number, so 0 becomes 96 and 2
         ' becomes 98. The same offset is used in the no-reset initializer.
         Dim secondaryAddress_r As Integer = 96 + SecondaryAddress
@@ -75,14 +75,15 @@ Partial Public MustInherit Class cHWIOBaseClass
             ' send anything while mbInitialized is False.
             mbInitialized = True
 
-            'Test for connection by asking the device to identify itself.
-            Me.Base_WriteToInstrument("*cls;*idn?")
+            'Test for connection by asking the device to identify itself. A write or read that fails
+            ' fails the initialization.
+            If Not Me.Base_WriteToInstrument("*cls;*idn?", ErrorString) Then Throw New Exception(ErrorString)
 
             'Read the response.
-            IDNString = Me.Base_ReadFromInstrument()
+            If Not Me.Base_ReadFromInstrument(IDNString, ErrorString) Then Throw New Exception(ErrorString)
 
-            Me.Base_WriteToInstrument("*RST;*OPC?")
-            IDNString = Me.Base_ReadFromInstrument()
+            If Not Me.Base_WriteToInstrument("*RST;*OPC?", ErrorString) Then Throw New Exception(ErrorString)
+            If Not Me.Base_ReadFromInstrument(IDNString, ErrorString) Then Throw New Exception(ErrorString)
 
         Catch ex As InvalidCastException
             mbInitialized = False
@@ -166,25 +167,27 @@ Partial Public MustInherit Class cHWIOBaseClass
     ''' <returns>Boolean value indicating success/failure of initialization</returns>
     Protected Overloads Function Base_Initialize_no_Reset(ByRef ErrorString As String, ByVal SecondaryAddress As Integer) As Boolean
 
-        Dim IDNString As String
+        Dim IDNString As String = ""
 
         Try
             'Using the default NI implementation for the init of GPIB device.
             GpibDevice = New NationalInstruments.NI4882.Device(0, myGpibAddress, 96 + SecondaryAddress)
+            ' Set before the first write, which is refused while the flag is False.
+            mbInitialized = True
 
             'Test for connection by asking the device to identify itself.
             Me.Base_WriteToInstrument("*cls;*idn?")
 
-            'Read the response.
-            IDNString = Me.Base_ReadFromInstrument()
+            'Read the response; without one the interface stays uninitialized.
+            mbInitialized = Me.Base_ReadFromInstrument(IDNString, ErrorString)
 
         Catch ex As InvalidCastException
+            mbInitialized = False
             ErrorString = ex.ToString
             Return False
         End Try
 
-        mbInitialized = True
-        Return True
+        Return mbInitialized
 
     End Function
 
@@ -500,6 +503,9 @@ Partial Public MustInherit Class cHWIOBaseClass
 
                         If VisaStatus < 0 Then
                             ErrorString = CInt(myIOConfig) & ": Error occurred reading from the instrument."
+                            ' With nothing received the read failed; after a full buffer the reply
+                            ' is already complete, as in the retry below.
+                            If ReadBuffer.Length = 0 Then Return False
                         End If
                         ' A read that exactly fills the buffer may have more data waiting, so the
                         ' loop reads again. With 1024 bytes, a 2500-byte reply takes three reads:
@@ -508,8 +514,7 @@ Partial Public MustInherit Class cHWIOBaseClass
                             Me.RecordGPIBCommandLog_Read("Buffer Overflow occurred!")
                         End If
                         ' Data is appended to whatever ReadBuffer already held, and every LF is
-                        ' removed. A negative VisaStatus only sets ErrorString and the loop still
-                        ' returns True, so callers must check ErrorString as well.
+                        ' removed.
                         ReadBuffer = ReadBuffer + resp.ToString(0, retCount).Replace(vbLf, "")
                     Loop While myTCPIP_BufferSize = retCount
                     Return True
@@ -710,7 +715,7 @@ Partial Public MustInherit Class cHWIOBaseClass
         'Write the Query command to the InstrumentDrivers.rscmw library
         If Not mbInitialized Then
             ErrorString = NOT_INITIALIZED
-            Return False
+            Return ""
         End If
 
         If CommandString.EndsWith(vbLf) Then
@@ -845,7 +850,7 @@ Partial Public MustInherit Class cHWIOBaseClass
     End Sub
 
     Protected Function isIOSupported(ByVal IOType As InstrumentIOConfigurationTypes) As Boolean
-        Return CStr(CType(IOType, String) & CType(SupportedIO, String)) = CInt(IOType)
+        Return (SupportedIO And IOType) = IOType
     End Function
 
 End Class

@@ -45,14 +45,18 @@ Public Class cHciCommandHelper
 
     ' FileMode.Open throws if the configuration file does not exist.
     fs = New FileStream(sHciConfigFile, FileMode.Open)
-    m_CommPortProperty = serializer.Deserialize(fs)
-    fs.Close()
+    Try
+      m_CommPortProperty = serializer.Deserialize(fs)
+    Finally
+      fs.Close()
+    End Try
     Dim IORead_Buffersize As Integer = 512
 
     ' A port on the same comId is reused; only a different comId creates a new Rs232.
     If m_CommPort Is Nothing OrElse _
             m_CommPort.Port <> m_CommPortProperty.comId Then
 
+      If m_CommPort IsNot Nothing Then m_CommPort.Close()
       m_CommPort = New Rs232()
 
     End If
@@ -478,8 +482,8 @@ Public Class cHciCommandHelper
         'extract the first comma after <RESULT
         iComma = sResultFormatting.IndexOf(",")
         ' Keeps the text from the first comma after "<RESULT"; the leading comma is dropped
-        ' below.
-        sResultFormatting = sResultFormatting.Substring(iComma, sResultFormatting.Length - iComma)
+        ' below. A tag without parameters ("<RESULT>") keeps none.
+        sResultFormatting = If(iComma = -1, "", sResultFormatting.Substring(iComma, sResultFormatting.Length - iComma))
 
         'get the end of the command result string
 
@@ -507,6 +511,8 @@ Public Class cHciCommandHelper
       ReplacedQryAscii = ReplaceKnownCommandFlags(rCommand.sCommandName, rCommand.sCommandResponseInHex)
       Dim Byt() As Byte = AsciStringToByteArray(ReplacedQryAscii + rCommand.sResultStringInHex.Replace("0x", ""))
       lenOfResp = 0
+      ' The reply is parsed against the expected text as its tags give it.
+      rCommand.sCommandResponseInHex = ReplacedQryAscii
     End If
 
     Try
@@ -646,6 +652,8 @@ Public Class cHciCommandHelper
       ReplacedQryAscii = ReplaceKnownCommandFlags(sCommandName, checkstr)
       Dim Byt() As Byte = AsciStringToByteArray(ReplacedQryAscii)
       lenOfResp = 0
+      ' The reply is compared with the expected text as its tags give it.
+      checkstr = ReplacedQryAscii
     End If
     Try
 
@@ -881,14 +889,14 @@ Public Class cHciCommandHelper
   Public Function AddMessageAndResponseToLog(ByRef rCommand As cOutCommands) As Boolean
     Dim AddedOK As Boolean
 
-    AddDetailLogEntry(convertEnumInterfaceName_to_HardwareInterfaceFriendlyName(rCommand.eControlHardware.ToString()) & ": " & _
+    AddedOK = AddDetailLogEntry(convertEnumInterfaceName_to_HardwareInterfaceFriendlyName(rCommand.eControlHardware.ToString()) & ": " & _
       rCommand.sCommandName & ": Send: " & rCommand.sCommandInHexStr)
 
-    AddDetailLogEntry(convertEnumInterfaceName_to_HardwareInterfaceFriendlyName(rCommand.eControlHardware.ToString()) & ": " & _
-      rCommand.sCommandName & ": Expected: " & rCommand.sCommandResponseInHex)
+    AddedOK = AddDetailLogEntry(convertEnumInterfaceName_to_HardwareInterfaceFriendlyName(rCommand.eControlHardware.ToString()) & ": " & _
+      rCommand.sCommandName & ": Expected: " & rCommand.sCommandResponseInHex) And AddedOK
 
-    AddDetailLogEntry(convertEnumInterfaceName_to_HardwareInterfaceFriendlyName(rCommand.eControlHardware.ToString()) & ": " & _
-      rCommand.sCommandName & ": Received: " & sDebugModeLastReceived)
+    AddedOK = AddDetailLogEntry(convertEnumInterfaceName_to_HardwareInterfaceFriendlyName(rCommand.eControlHardware.ToString()) & ": " & _
+      rCommand.sCommandName & ": Received: " & sDebugModeLastReceived) And AddedOK
 
 
     Return AddedOK
@@ -948,6 +956,8 @@ Public Class cHciCommandHelper
 
 
     If Integer.TryParse(WaitTime, WaitTimeInt) Then
+      ' A wait of 0 s is done at once; the timer takes only a positive interval.
+      If WaitTimeInt = 0 Then Return True
       'CREATE timer object in non-UI Thread with no action according to SDK doc:http://msdn.microsoft.com/en-us/library/system.timers.timer(v=vs.80).aspx
       waitTimer = New System.Timers.Timer(WaitTimeInt * 1000)
       ' Fires once; on elapse Enabled turns False, which is what waitOnTimer polls for.

@@ -431,10 +431,9 @@ Partial Public Class cOUT_Command_Definition_Dialog
                    ' accepts the "0x" prefix. For example, "0x001F" gives 31.
                    Log2TextBox("  Packets: " & (Convert.ToInt32(outCommand.sResultStringInHex.Replace("-", ""), 16)))
                End If
-               ' iStatus is held per command, so each step overwrites it. The tree keeps the
-               ' outcome of the last step, while the grid icon set in performCommand keeps the
-               ' first failure.
-               tree.interfaceList(iInterface).commandList(iCommand).iStatus = 1
+               ' iStatus is held per command. The first step sets it; a later step that passes
+               ' keeps an earlier step's failure, as the grid icon set in performCommand does.
+               If iStep = 0 OrElse tree.interfaceList(iInterface).commandList(iCommand).iStatus <> 2 Then tree.interfaceList(iInterface).commandList(iCommand).iStatus = 1
                iStepStatus = 1
                stepVerdict = SimpleVerdict.PASS
            Catch ex As GenericException

@@ -50,10 +50,10 @@ Public Class cRFPath_Compensation_Controller
         Read_XML = False
         Try
             Dim serializer As New XmlSerializer(GetType(cRFPath_Compensation))
-            Dim myFileStream As New StreamReader(_filename)
-            _crfpath_compensation(_index) = serializer.Deserialize(myFileStream)
-            Read_XML = _crfpath_compensation(_index).Initialize_Deserialized()
-            myFileStream.Close()
+            Using myFileStream As New StreamReader(_filename)
+                _crfpath_compensation(_index) = serializer.Deserialize(myFileStream)
+                Read_XML = _crfpath_compensation(_index).Initialize_Deserialized()
+            End Using
             Return Read_XML
         Catch ex As Exception
             ' Any failure while opening, reading or deserializing replaces the entry with default
@@ -72,9 +72,10 @@ Public Class cRFPath_Compensation_Controller
         Try
             If File.Exists(_filename) Then
                 Dim serializer As New XmlSerializer(GetType(cRFPath_Compensation))
-                Dim myFileStream As New StreamReader(_filename)
-                Dim _crfpath_compensation_reference As cRFPath_Compensation = serializer.Deserialize(myFileStream)
-                myFileStream.Close()
+                Dim _crfpath_compensation_reference As cRFPath_Compensation
+                Using myFileStream As New StreamReader(_filename)
+                    _crfpath_compensation_reference = serializer.Deserialize(myFileStream)
+                End Using
                 Read_Reference = _crfpath_compensation_reference.Initialize_Deserialized()
 
                 If Read_Reference Then
@@ -104,9 +105,9 @@ Public Class cRFPath_Compensation_Controller
         Dim _rfpath As RFPath = _index
         Dim _filename As String = gsCalFilePath & "rfpc_" & _index.ToString("00") & "_" & _rfpath.ToString.ToLower & ".xml"
         Dim serializer As New XmlSerializer(_crfpath_compensation(_index).GetType())
-        Dim writer As New StreamWriter(_filename)
-        serializer.Serialize(writer, _crfpath_compensation(_index))
-        writer.Close()
+        Using writer As New StreamWriter(_filename)
+            serializer.Serialize(writer, _crfpath_compensation(_index))
+        End Using
         Return True
     End Function
     Private Function Initialize_RFPath(ByVal _index As Integer) As Boolean
@@ -320,9 +321,10 @@ Public Class cRFPath_Compensation_Controller
         _path_new = gsCalFilePath & "\_archived"
         If Not Directory.Exists(_path_new) Then Directory.CreateDirectory(_path_new)
         ' The legacy file is moved to "_archived" only if no file of that name is already there.
-        ' Otherwise it stays in place.
+        ' Otherwise it stays in place. Once it is archived, its reference file follows it there
+        ' in the same way.
         If Not File.Exists(_path_new & "\" & _filename_nopath) Then File.Move(_filename_old, _path_new & "\" & _filename_nopath)
-        If Not File.Exists(_filename_old) AndAlso Not File.Exists(_path_new & "\" & _filename_nopath) Then File.Move(_filename_reference_old, _path_new & "\" & "ref_" & _filename_nopath)
+        If Not File.Exists(_filename_old) AndAlso File.Exists(_filename_reference_old) AndAlso Not File.Exists(_path_new & "\" & "ref_" & _filename_nopath) Then File.Move(_filename_reference_old, _path_new & "\" & "ref_" & _filename_nopath)
 
         RaiseEvent RFPath_Compensation_Execution_Message("Path Compensation legacy file: " & _filename_nopath & " successfully loaded and archived.", False)
         Return False
@@ -483,9 +485,10 @@ Public Class cRFPath_Compensation_Controller
             ' warning. Every other load failure throws to the catch below, which aborts the run.
             If Not LoadInstrument(InstrumentType.itSIGNAL_GENERATOR, InstrumentShortType.SG_H, m_SG_HIGH) Then
                 RaiseEvent RFPath_Compensation_Execution_Message("WARNING: Could not load High Frequency Signal Generator, Path Compensation for corresponding paths will not be performed!", True)
+            Else
+                AddHandler m_SG_HIGH.ErrorOccurred, AddressOf Instrument_ErrorOccurred
+                AddHandler m_SG_HIGH.CommandDone, AddressOf Instrument_CommandDone
             End If
-            AddHandler m_SG_HIGH.ErrorOccurred, AddressOf Instrument_ErrorOccurred
-            AddHandler m_SG_HIGH.CommandDone, AddressOf Instrument_CommandDone
 
             If Not LoadInstrument(InstrumentType.itSWITCH_UNIT, InstrumentShortType.SU, m_SU) Then
                 Throw New InstrumentsException("ERROR: Fail to load test instrument.(Switching Unit)")

@@ -499,24 +499,24 @@ Public Class cRFPath_Compensation
                 Me._dependencies = Nothing
                 Me._dependencies_string = ""
             Case RFPath.OUT_CABLE
-                ReDim Me._dependencies(1)
+                ReDim Me._dependencies(0)
                 Me._dependencies(0) = RFPath.SG
                 Me._dependencies_string = "SG"
             Case RFPath.BT
-                ReDim Me._dependencies(1)
+                ReDim Me._dependencies(0)
                 Me._dependencies(0) = RFPath.OUT_CABLE
                 Me._dependencies_string = "OUT_CABLE"
             Case RFPath.OUT_SA
-                ReDim Me._dependencies(1)
+                ReDim Me._dependencies(0)
                 Me._dependencies(0) = RFPath.SG
                 Me._dependencies_string = "SG"
             Case RFPath.OUT_BT_A
-                ReDim Me._dependencies(2)
+                ReDim Me._dependencies(1)
                 Me._dependencies(0) = RFPath.SG
                 Me._dependencies(1) = RFPath.BT
                 Me._dependencies_string = "SG; BT"
             Case RFPath.OUT_BT_B
-                ReDim Me._dependencies(2)
+                ReDim Me._dependencies(1)
                 Me._dependencies(0) = RFPath.SG
                 Me._dependencies(1) = RFPath.BT
                 Me._dependencies_string = "SG; BT"
@@ -561,7 +561,7 @@ Public Class cRFPath_Compensation
                 temprfpath_compensation_data(i).Frequency = _frequency_start + (i * _frequency_step)
                 Me._rfpath_compensation_data_valid(i) = False
 
-                For j As Integer = 0 To _nfrequencies - 1
+                For j As Integer = 0 To _RFPath_Compensation_Data.Length - 1
                     If temprfpath_compensation_data(i).Frequency = _RFPath_Compensation_Data(j).Frequency Then
                         temprfpath_compensation_data(i).Current = _RFPath_Compensation_Data(j).Current
                         temprfpath_compensation_data(i).Previous = _RFPath_Compensation_Data(j).Previous
@@ -642,7 +642,7 @@ Public Class cRFPath_Compensation
     End Function
 
     Public Function Initialize_Legacy() As Boolean
-        Dim result_flag As Boolean = False
+        Dim result_flag As Boolean = True
         _ExpiryDate = DateAdd(DateInterval.Day, _expirywindow_weeks * 7, _CurrentDate)
         result_flag = (result_flag And ReAssign_Data())
 

@@ -183,6 +183,7 @@ Imports System.Xml.Serialization
             fs = New FileStream(xmlFile, FileMode.Open)
             g_CommPort = CType(xmlSer.Deserialize(fs), CommPort)
         Catch ex As Exception
+            If fs IsNot Nothing Then fs.Close()
             Return False
         End Try
         fs.Close()
@@ -256,6 +257,7 @@ Imports System.Xml.Serialization
             fs = New FileStream(xmlFile, FileMode.Open)
             g_CommPort = CType(xmlSer.Deserialize(fs), CommPort)
         Catch ex As Exception
+            If fs IsNot Nothing Then fs.Close()
             Return False
         End Try
         fs.Close()
@@ -307,9 +309,9 @@ Imports System.Xml.Serialization
             Return False
         End If
         Dim ASCII As System.Text.Encoding
-        ' The byte arrays are compared as decoded text, so two arrays that decode to the same
-        ' string count as equal.
-        ASCII = System.Text.Encoding.UTF8
+        ' The byte arrays are compared as decoded text. Latin-1 gives each byte its own
+        ' character, so only equal arrays decode to the same string.
+        ASCII = System.Text.Encoding.GetEncoding(28591)
         'Comparison of Master BD Address
         If ASCII.GetString(Me.MasterBdAddress).Equals(ASCII.GetString(tempOUT.MasterBdAddress)) = False Then
             Return False

@@ -1071,8 +1071,9 @@ skip1:
 
 
             counter = 0
-            ' Triplets in written order: 000 = 0, 001 = π/4, 011 = π/2, 010 = 3π/4, 110 = ±π, 111
-            ' = -3π/4, 101 = -π/2 and 100 = -π/4, matching get_PSK_binary_Code.
+            ' Triplets in written order: 000 = 0, 001 = π/4, 011 = π/2, 010 = 3π/4, 110 = π, 111
+            ' = -3π/4, 101 = -π/2 and 100 = -π/4, matching get_PSK_binary_Code. The half turn is
+            ' +π, where the search below folds a measured half turn.
             For y = 2 To Bin.Length Step 3
                 If Bin.Substring(y, 1) = "0" Then
                     If Bin.Substring(y - 1, 1) = "0" Then
@@ -1104,7 +1105,7 @@ skip1:
                                 phase_diff(counter) = +(1 * Math.PI)
                             Else
                                 ReDim Preserve phase_diff(counter)
-                                phase_diff(counter) = -(1 * Math.PI)
+                                phase_diff(counter) = +(1 * Math.PI)
                             End If
                         End If
                     End If
@@ -1151,13 +1152,15 @@ skip1:
         bin_string_found = False
         counter = 0
 
-        i = 0
+        ' Each start i compares the step from the symbol before it, so i starts one symbol in and
+        ' the match is reported at that earlier symbol (i - spc).
+        i = spc
         Do While i <= Rad.Length - (LetzterSampleFsk - (131 * spc))
 
             Dim diff_index As Integer = 0
 
             k = 0
-            Do While k <= phase_diff.Length * spc
+            Do While k < phase_diff.Length * spc
 
                 Dim phase_diff_i As Single = Rad(i + k) - Rad(i + k - spc)
 
@@ -1182,7 +1185,7 @@ skip1:
                 End If
 
                 diff_index = diff_index + 1
-                bin_string_found = False
+                bin_string_found = True
                 k = k + spc
             Loop
             If bin_string_found = True Then
@@ -1194,6 +1197,7 @@ skip1:
                     ReDim Preserve Funktionsimport(counter)
 
                     Funktionsimport(counter) = i - spc
+                    counter = counter + 1
 
                 End If
 
@@ -1530,12 +1534,12 @@ skip1:
             If Modulation = "pi/4-DQPSK" Then
 
                 If Phase_difference >= 0 And Phase_difference <= (1 / 2 * Math.PI) Then
-                    complex_compensate(k) = Phase(k - spc) + (1 / 4 * Math.PI)
+                    complex_compensate(k) = -(Phase(k - spc) + (1 / 4 * Math.PI))
                 ElseIf Phase_difference >= -1 / 2 * Math.PI And Phase_difference <= 0 Then
                     complex_compensate(k) = -Phase(k - spc) + (1 / 4 * Math.PI)
 
                 ElseIf Phase_difference >= 1 / 2 * Math.PI And Phase_difference <= 1 * Math.PI Then
-                    complex_compensate(k) = Phase(k - spc) + (3 / 4 * Math.PI)
+                    complex_compensate(k) = -(Phase(k - spc) + (3 / 4 * Math.PI))
                 ElseIf Phase_difference >= -1 * Math.PI And Phase_difference <= -(1 / 2 * Math.PI) Then
                     complex_compensate(k) = -Phase(k - spc) + (3 / 4 * Math.PI)
                 End If
