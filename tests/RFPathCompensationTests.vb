@@ -71,15 +71,18 @@ Public Class RFPathCompensationTests
     End Sub
 
     <Fact>
-    Public Sub WithoutTheHighFrequencyGeneratorTheRunGoesOnToThePaths()
+    Public Sub WithoutTheHighFrequencyGeneratorItsPathsAreNotPerformed()
         Dim rfpc = SGOnly(0), messages As New List(Of String)
         guActiveInstrumentConfiguration.Instruments(3).InstrumentName = "SG_H unused"    ' none configured
+        rfpc(RFPath.SG).Selected = False
+        rfpc(RFPath.SG_HIGH_DIRECT_OUT).Selected = True
         AddHandler rfpc.RFPath_Compensation_Execution_Message, Sub(m, r) messages.Add(m)
-        Using answers As New DialogAnswers(DialogResult.Cancel)
+        Using answers As New DialogAnswers()
             rfpc.Execute(False)
-            Assert.StartsWith("cRFPath_Compensation_Dialog1: ", answers.Answered(0))
+            Assert.StartsWith("cRFPath_Compensation_Dialog1: RF Path Compensation : 09 - ", answers.Answered(0))
         End Using
         Assert.Contains("WARNING: Could not load High Frequency Signal Generator, Path Compensation for corresponding paths will not be performed!", messages)
+        Assert.Empty(Directory.GetFiles(mFolder, "rfpc_*"))
     End Sub
 
     <Fact>

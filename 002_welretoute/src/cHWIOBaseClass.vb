@@ -387,9 +387,9 @@ Partial Public MustInherit Class cHWIOBaseClass
 
             Base_IOTimeout(NationalInstruments.NI4882.TimeoutValue.T30s.ToString("g"))
 
-            ' Any result of 0 or below counts as pass. The timeout is then set to T30s, regardless
-            ' of its earlier value.
-            If CInt(resp) <= 0 Then
+            ' Only a result of 0 counts as pass; any other value is an error code. The timeout is
+            ' then set to T30s, regardless of its earlier value.
+            If CInt(resp) = 0 Then
                 Return CalibrationResult.crPASSED
             Else
                 Return CalibrationResult.crFAILED

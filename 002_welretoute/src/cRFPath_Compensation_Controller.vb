@@ -82,7 +82,7 @@ Public Class cRFPath_Compensation_Controller
                     Dim i As Integer, _freq_tmp As Double, _index_tmp As Integer
                     ' Only Reference values are copied, and target points are found by frequency
                     ' rather than by position.
-                    For i = 0 To _crfpath_compensation(_index).Length
+                    For i = 0 To _crfpath_compensation(_index).Length - 1
                         _freq_tmp = _crfpath_compensation_reference._RFPath_Compensation_Data(i).Frequency
                         _index_tmp = _crfpath_compensation(_index).Get_IndexByFreq(_freq_tmp)
                         _crfpath_compensation(_index)._RFPath_Compensation_Data(_index_tmp).Reference = _crfpath_compensation_reference._RFPath_Compensation_Data(i).Reference
@@ -1237,6 +1237,8 @@ Public Class cRFPath_Compensation_Controller
     End Function
     Private Function Execute_SG_HIGH_DIRECT_OUT(ByVal _as_reference As Boolean) As Boolean
         Dim _index As Integer = 9
+        ' Without the high-frequency generator (not loaded) the path is not performed.
+        If m_SG_HIGH Is Nothing Then Return False
 
         m_SU.Reset()
         m_SU.Activate_high_frequencies_Interferer()
@@ -1299,6 +1301,8 @@ Public Class cRFPath_Compensation_Controller
     End Function
     Private Function Execute_SG_HIGH_COMBINE_OUT(ByVal _as_reference As Boolean) As Boolean
         Dim _index As Integer = 10
+        ' Without the high-frequency generator (not loaded) the path is not performed.
+        If m_SG_HIGH Is Nothing Then Return False
 
         m_SU.Reset()
         m_SU.Activate_both_Interferers()
