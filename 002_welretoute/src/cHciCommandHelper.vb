@@ -511,8 +511,9 @@ Public Class cHciCommandHelper
       ReplacedQryAscii = ReplaceKnownCommandFlags(rCommand.sCommandName, rCommand.sCommandResponseInHex)
       Dim Byt() As Byte = AsciStringToByteArray(ReplacedQryAscii + rCommand.sResultStringInHex.Replace("0x", ""))
       lenOfResp = 0
-      ' The reply is parsed against the expected text as its tags give it.
-      rCommand.sCommandResponseInHex = ReplacedQryAscii
+      ' The reply is parsed against the expected text with its byte tags filled in.
+      ReplaceKnownCommandFlags_ASCIIReplace(rCommand.sCommandResponseInHex, True)
+      ReplaceKnownCommandFlags_ASCIIReplace(rCommand.sCommandResponseInHex, False)
     End If
 
     Try
@@ -652,8 +653,9 @@ Public Class cHciCommandHelper
       ReplacedQryAscii = ReplaceKnownCommandFlags(sCommandName, checkstr)
       Dim Byt() As Byte = AsciStringToByteArray(ReplacedQryAscii)
       lenOfResp = 0
-      ' The reply is compared with the expected text as its tags give it.
-      checkstr = ReplacedQryAscii
+      ' The reply is compared with the expected text with its byte tags filled in.
+      ReplaceKnownCommandFlags_ASCIIReplace(checkstr, True)
+      ReplaceKnownCommandFlags_ASCIIReplace(checkstr, False)
     End If
     Try
 
