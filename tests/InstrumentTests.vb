@@ -122,6 +122,13 @@ Public Class InstrumentTests
         Assert.True(driver.ResetAndClose())
         Assert.Contains("VISA instrument at 127.0.0.1 - Write - 2: *IDN?", File.ReadAllText(Path.Combine(mFolder, "LorroTro.BluetoothRFTestSolution.GPIB.Log.txt")))
     End Sub
+
+    <Fact>
+    Public Sub AGpibDriverInitializedWithoutResetAsksTheInstrumentWhoItIs()
+        Dim driver As New HwioGpibDriver(7)
+        Assert.True(driver.InitializeWithoutReset())
+        Assert.Contains("GPIB instrument at 7 - Read - 1: Simulated,GPIB0::7::96,0,1.0", File.ReadAllText(Path.Combine(mFolder, "LorroTro.BluetoothRFTestSolution.GPIB.Log.txt")))
+    End Sub
 End Class
 
 ''' <summary>
@@ -413,6 +420,35 @@ Public Class TcpipDriver
 
     Public Function ResetAndClose() As Boolean
         Return Base_Reset(LastError) AndAlso Base_Close(LastError) AndAlso Base_TCPIP_Close(LastError)
+    End Function
+End Class
+
+''' <summary>
+''' A driver on the GPIB interface built on cHWIOBaseClass, initialized without a reset.
+''' </summary>
+Public Class HwioGpibDriver
+    Inherits cHWIOBaseClass
+    Public LastError As String = ""
+
+    Public Sub New(address As Integer)
+        myIOConfig = InstrumentIOConfigurationTypes.GPIB
+        myGpibAddress = address
+    End Sub
+
+    Public Overrides ReadOnly Property SupportedIO As InstrumentIOConfigurationTypes
+        Get
+            Return InstrumentIOConfigurationTypes.GPIB
+        End Get
+    End Property
+
+    Public Overrides ReadOnly Property DeviceName As String
+        Get
+            Return "GPIB instrument at " & myGpibAddress
+        End Get
+    End Property
+
+    Public Function InitializeWithoutReset() As Boolean
+        Return Base_Initialize_no_Reset(LastError)
     End Function
 End Class
 
