@@ -15,9 +15,8 @@ namespace LorroTro.AppLauncher.Server
         {
             // FriendlyName is usually the executable file name, so stripping the extension gives
             // the name Windows lists for this process.
-            string processName = AppDomain.CurrentDomain.FriendlyName;
-            string friendlyName = Path.GetFileNameWithoutExtension(processName);
-            Process[] arrProcesses = Process.GetProcessesByName(friendlyName);
+            string processName = Path.GetFileNameWithoutExtension(AppDomain.CurrentDomain.FriendlyName);
+            Process[] arrProcesses = Process.GetProcessesByName(processName);
             // The count includes this process, so more than one means another copy already runs.
             if (arrProcesses.Length > 1)
                 Environment.Exit(0);
