@@ -181,7 +181,6 @@ Partial Public MustInherit Class cGpibBaseClass
     End Function
     Public Function Base_SelfTest(ByRef ErrorString As String) As SelfTestResult
         Dim response As String
-        Dim cmd As String
 
         If mbInitialized = False Then
             ErrorString = NOT_INITIALIZED
@@ -192,8 +191,7 @@ Partial Public MustInherit Class cGpibBaseClass
             ' With no timeout, this waits as long as the self-test runs. If the read throws, the
             ' timeout stays at None.
             GpibDevice.IOTimeout = NationalInstruments.NI4882.TimeoutValue.None
-            cmd = "*TST?;*OPC"
-            GpibDevice.Write(cmd)
+            GpibDevice.Write("*TST?;*OPC")
             response = GpibDevice.ReadString
             GpibDevice.IOTimeout = NationalInstruments.NI4882.TimeoutValue.T10s
         Catch ex As InvalidCastException
@@ -211,7 +209,6 @@ Partial Public MustInherit Class cGpibBaseClass
     End Function
     Protected Function Base_Calibrate(ByRef ErrorString As String) As CalibrationResult
         Dim response As String
-        Dim cmd As String
 
         If mbInitialized = False Then
             ErrorString = NOT_INITIALIZED
@@ -221,8 +218,7 @@ Partial Public MustInherit Class cGpibBaseClass
         Try
             GpibDevice.IOTimeout = NationalInstruments.NI4882.TimeoutValue.None
 
-            cmd = "*CAL?;*OPC"
-            GpibDevice.Write(cmd)
+            GpibDevice.Write("*CAL?;*OPC")
             response = GpibDevice.ReadString
             GpibDevice.IOTimeout = NationalInstruments.NI4882.TimeoutValue.T100s
         Catch ex As InvalidCastException
@@ -265,7 +261,7 @@ Partial Public MustInherit Class cGpibBaseClass
             RecordGPIBLog(WriteString, DeviceName)
         End If
 
-        Dim Tempo As String
+        Dim bufferRead As String
         Dim twoway As Boolean = False
         If mbInitialized = False Then
             ErrorString = NOT_INITIALIZED
@@ -288,7 +284,7 @@ Partial Public MustInherit Class cGpibBaseClass
 
 
             If twoway Then
-                Tempo = GpibDevice.ReadString()
+                bufferRead = GpibDevice.ReadString()
             End If
         Catch ex As InvalidCastException
             ErrorString = ex.Message()
@@ -386,19 +382,19 @@ Partial Public MustInherit Class cGpibBaseClass
     ''' InvalidCastException is caught, so I/O errors reach the caller.
     ''' </summary>
     Public Shared Function RecordGPIBLog(ByVal GpibString As String, ByVal Instrument As String) As Boolean
-        Dim GPIBbin As IO.StreamWriter
+        Dim objWriter As IO.StreamWriter
 
         Try
             If IO.File.Exists(gsStartPath & "\gpiblog\" & Instrument & ".txt") Then  ' If file already exists
-                GPIBbin = IO.File.AppendText(gsStartPath & "\gpiblog\" & Instrument & ".txt")
-                GPIBbin.WriteLine(System.DateTime.Now.ToString & ": " & GpibString)
-                GPIBbin.Flush()
-                GPIBbin.Close()
+                objWriter = IO.File.AppendText(gsStartPath & "\gpiblog\" & Instrument & ".txt")
+                objWriter.WriteLine(System.DateTime.Now.ToString & ": " & GpibString)
+                objWriter.Flush()
+                objWriter.Close()
             Else
-                GPIBbin = IO.File.CreateText(gsStartPath & "\gpiblog\" & Instrument & ".txt")
-                GPIBbin.WriteLine(System.DateTime.Now.ToString & ": " & GpibString)
-                GPIBbin.Flush()
-                GPIBbin.Close()
+                objWriter = IO.File.CreateText(gsStartPath & "\gpiblog\" & Instrument & ".txt")
+                objWriter.WriteLine(System.DateTime.Now.ToString & ": " & GpibString)
+                objWriter.Flush()
+                objWriter.Close()
             End If
         Catch ex As InvalidCastException
             Return False

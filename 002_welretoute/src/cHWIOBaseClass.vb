@@ -18,7 +18,7 @@ Partial Public MustInherit Class cHWIOBaseClass
     Protected myGpibAddress As Integer
 
     Protected myTCPIPAddress As String
-    Protected myTCPIP_BufferSize As Integer = MyTCPIP_DefaultBufferSize
+    Protected myTCPIP_BufferSize As Integer = myTCPIP_DefaultBufferSize
     Protected Const myTCPIP_DefaultBufferSize As Integer = 1024      'give it a large buffer.
     Private ASCCI As New System.Text.ASCIIEncoding()
     Protected m_VisaInstrument As InstrumentDrivers.rscmw
@@ -409,9 +409,8 @@ Partial Public MustInherit Class cHWIOBaseClass
     End Function
 
     Protected Overridable Overloads Function WriteGpib(ByVal CommandString As String, ByRef Response As String) As Boolean
-        ' 100% is an Integer literal, so this picks the three-argument overload with a 100 ms
-        ' wait.
-        Return WriteGpib(CommandString, Response, 100%)
+        ' The three-argument overload, with a 100 ms wait.
+        Return WriteGpib(CommandString, Response, 100)
     End Function
 
     Protected Overloads Function WriteGpib(ByVal CommandString As String, ByRef Response As String, ByVal WaitAfterWriteMs As Integer) As Boolean
@@ -620,8 +619,6 @@ Partial Public MustInherit Class cHWIOBaseClass
 
         'Write the command
         Try
-            Dim isMIPI As Boolean = False
-
             GpibDevice.Write(WriteString)
 
             If WriteString.IndexOf("SWE") > -1 Then 'Check if command contains our stealthy versioning tag for the control software.
