@@ -108,17 +108,13 @@ Public Class resultTable
     End Function
 
     Public Function AddRowAndReturn(ByVal SArray() As String) As String
-        Dim i As Integer
         AddRow(SArray)
         ' Equals count - 1, the row just added.
-        i = myTable.Length - 1
-        Return RowToString(i)
+        Return RowToString(myTable.Length - 1)
     End Function
     Public Function fnAddRowAndReturn(ByVal SArray() As String) As String
-        Dim i As Integer
         AddRow(SArray)
-        i = myTable.Length - 1
-        Return fnRowToStr(i)
+        Return fnRowToStr(myTable.Length - 1)
     End Function
     Public Function fnFormartRowString(ByVal SArray() As String, addtoTable As Boolean) As String
         If addtoTable = True Then

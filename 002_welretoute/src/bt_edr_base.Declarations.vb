@@ -361,8 +361,8 @@ Partial Public Class bt_edr_base
     ''' Every text in this group starts with vbCrLf, so it lands on its own line when appended
     ''' to other text.
     ''' </summary>
-    Public Const ER_IMMI As String = vbCrLf & "Problem occurred with EMMI."
-    Public Const caenyx As String = vbCrLf & "Unexpected error has occured.  Please refer to the log files for more information."
+    Public Const ER_EMMI As String = vbCrLf & "Problem occurred with EMMI."
+    Public Const unexperr As String = vbCrLf & "Unexpected error has occured.  Please refer to the log files for more information."
     Public Const instfail As String = vbCrLf & "Instruments failed to load.  Please ensure everything is turned on."
     Public Const sscufail As String = vbCrLf & "Could not configure the SSCU Switching Unit"
     Public Const toutfail As String = vbCrLf & "Test Mode with the OUT failed."
@@ -384,9 +384,9 @@ Partial Public Class bt_edr_base
     Public Const shortburst As String = vbCrLf & "Error in analyzing the spectrum analyzer trace - burst too short."
     Public Const cbterror As String = vbCrLf & "There was an error in the connection with the CBT.  Please restart the test case."
     ''' <summary>
-    ''' This ends with ER_IMMI, including ER_IMMI's leading line break, so the message always
+    ''' This ends with ER_EMMI, including ER_EMMI's leading line break, so the message always
     ''' spans two lines.
     ''' </summary>
-    Public Const TIM0001 As String = "Error: 0xnnnnnnnnnAD: " & ER_IMMI
+    Public Const TIM0001 As String = "Error: 0xnnnnnnnnnAD: " & ER_EMMI
 
 End Class

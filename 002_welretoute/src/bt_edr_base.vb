@@ -362,12 +362,12 @@ Partial Public Class bt_edr_base
         Dim Result() As Byte
         Dim BinaryString As String = ""
         ' Expects a non-negative whole number. Digits are built least significant first and
-        ' then left-padded with 0 to 34 digits, so 5 gives 31 zeros followed by 101.
+        ' then left-padded with 0 to NumDigits digits, so 5 in 34 digits is 31 zeros followed by 101.
         Do While ADouble <> 0
             BinaryString = CStr(ADouble Mod 2) & BinaryString
             ADouble = CLng(ADouble) \ 2
         Loop
-        Do While Len(BinaryString) <> 34
+        Do While Len(BinaryString) <> NumDigits
             BinaryString = "0" & BinaryString
         Loop
         ReDim Result(Len(BinaryString) - 1)
@@ -637,15 +637,13 @@ Partial Public Class bt_edr_base
     Public Shared Function fnConvertBERResultFromStringToDouble(sBERpercent As String) As Double
         If sBERpercent = "Simulation" Then
             Randomize()
-            Dim dBER As Double
             ' A whole number from 100 to 999 over 1,000 or 1,000,000 gives a percentage, which
             ' is then divided by 100. 500 over 1,000 is 0.5 %, returned as 0.005. Randomize()
             ' reseeds on every call.
             Dim sBER As String = CStr(CInt(Int(900 * Rnd() + 100)) / 10 ^ (3 * CInt(Int(2 * Rnd() + 1))))
             sBER = Replace(sBER, vbCr, "")
             sBER = Replace(sBER, vbLf, "")
-            dBER = CDbl(sBER)
-            Return dBER / 100
+            Return CDbl(sBER) / 100
         End If
         Try
             sBERpercent = Replace(sBERpercent, vbCr, "")
@@ -663,7 +661,6 @@ Partial Public Class bt_edr_base
     Public Shared Function fnConvertPERResultFromStringToDouble(sPERpercent As String) As Double
         ' Unlike the BER parser, this one returns the value in percent, not as a fraction.
         If sPERpercent = "Simulation" Then
-            Dim dPER As Double
             Dim sPER As String
             If InStr(sPERpercent, ",") > 0 Then
                 sPER = Left(sPERpercent, InStr(sPERpercent, ",") - 1)
@@ -674,8 +671,7 @@ Partial Public Class bt_edr_base
             End If
             sPER = Replace(sPER, vbCr, "")
             sPER = Replace(sPER, vbLf, "")
-            dPER = CDbl(sPER)
-            Return dPER
+            Return CDbl(sPER)
         End If
         Try
             sPERpercent = Replace(sPERpercent, vbCr, "")

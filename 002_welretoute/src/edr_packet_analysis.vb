@@ -627,8 +627,6 @@ skip1:
         Dim sollwert_bits() As Double = {2.356194490192345, -2.356194490192345, 2.356194490192345, -2.356194490192345, _
                                     2.356194490192345, -2.356194490192345, -2.356194490192345, 2.356194490192345, _
                                     2.356194490192345, 2.356194490192345}
-        ' Both names refer to the same array object.
-        Dim Trailer_quadrant() As Double = sollwert_bits
 
         SyncSeq_mit_minus = False
         k = pskstart + spc
@@ -642,7 +640,7 @@ skip1:
                 Rad_increase = Rad_increase + (2 * Math.PI)
             End If
 
-            If Rad_increase - Trailer_quadrant(i) <= -tolerance Or Rad_increase - Trailer_quadrant(i) >= tolerance Then
+            If Rad_increase - sollwert_bits(i) <= -tolerance Or Rad_increase - sollwert_bits(i) >= tolerance Then
                 SyncSeq_mit_minus = False
                 Exit Do
             End If
@@ -958,7 +956,7 @@ skip1:
         Dim Tolerance As Single = Math.PI / 4
         Dim phase_diff() As Single
         Dim LetzterSampleFsk As Integer
-        Dim Funktionsimport() As Integer = {0}
+        Dim find_bin_seq() As Integer = {0}
         Dim i As Integer
         Dim k As Integer
 
@@ -1191,12 +1189,12 @@ skip1:
             If bin_string_found = True Then
 
                 If counter = 0 Then
-                    Funktionsimport(counter) = i - spc
+                    find_bin_seq(counter) = i - spc
                     counter = counter + 1
                 Else
-                    ReDim Preserve Funktionsimport(counter)
+                    ReDim Preserve find_bin_seq(counter)
 
-                    Funktionsimport(counter) = i - spc
+                    find_bin_seq(counter) = i - spc
                     counter = counter + 1
 
                 End If
@@ -1206,7 +1204,7 @@ skip1:
             i = i + 1
         Loop
 
-        Return Funktionsimport
+        Return find_bin_seq
 
     End Function
 
@@ -1216,9 +1214,9 @@ skip1:
     ''' </summary>
     Public Shared Function compare_2_bit_sequences(ByVal Bin1 As String, ByVal Bin2 As String) As Integer()
         Dim i As Integer
-        Dim bat() As Integer = {0}
+        Dim diff_positions() As Integer = {0}
         Dim counter As Integer = 0
-        Dim bin_string_found As Integer = 0
+        Dim diff_count As Integer = 0
 
         counter = 0
         For i = 0 To Bin1.Length - 1 Step 1
@@ -1228,24 +1226,24 @@ skip1:
 
 
                 If counter = 0 Then
-                    bat(counter) = i
+                    diff_positions(counter) = i
 
                     counter = counter + 1
                 Else
 
-                    ReDim Preserve bat(counter)
-                    bat(counter) = i
+                    ReDim Preserve diff_positions(counter)
+                    diff_positions(counter) = i
 
                     counter = counter + 1
 
                 End If
 
-                bin_string_found = bin_string_found + 1
+                diff_count = diff_count + 1
 
             End If
         Next
 
-        Return bat
+        Return diff_positions
 
     End Function
 
@@ -1264,7 +1262,6 @@ skip1:
         Dim returnstring As String = ""
         Dim LeftLength As Integer
         Dim Fertig As Boolean
-        Dim Substring As String
 
         LeftLength = Length
         Fertig = False
@@ -1277,8 +1274,7 @@ skip1:
                 LeftLength = LeftLength - WholeSequence.Length
             Else
 
-                Substring = WholeSequence.Substring(0, LeftLength)
-                returnstring = returnstring + Substring
+                returnstring = returnstring + WholeSequence.Substring(0, LeftLength)
                 LeftLength = 0
                 Fertig = True
             End If

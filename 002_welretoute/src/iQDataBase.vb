@@ -76,7 +76,7 @@ Public Class HciEvent
     
     Public Shared Function GetParameterLength(ByVal EventPacket As Byte()) As Integer
         Dim ParamLen As Integer = 0
-        Dim bRes As Boolean = GetByteAtIndex(EventPacket, 1, ParamLen)
+        GetByteAtIndex(EventPacket, 1, ParamLen)
         Return ParamLen
     End Function
 
@@ -96,7 +96,7 @@ Public Class HciEvent
 
     Public Shared Function GetEventOctet(ByVal EventPacket As Byte()) As Integer
         Dim EventOctet As Integer = 0
-        Dim bRes As Boolean = GetByteAtIndex(EventPacket, 0, EventOctet)
+        GetByteAtIndex(EventPacket, 0, EventOctet)
         Return EventOctet
     End Function
     
