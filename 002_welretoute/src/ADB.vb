@@ -37,7 +37,7 @@ Public Class ADB
         ' in LE we want to be able to set the channel.
         ' in BT we want to be able to change the role.
 
-        Dim hexr_p, hchn_p, htst_p As String     ' Channel and Test Case Pattern
+        Dim hexChannel, hexLength, hexPayload As String     ' The LE test parameters
 
         Select Case command.sCommandName
             ' Classic reset and LE reset send the same command.
@@ -52,13 +52,13 @@ Public Class ADB
             Case ute.gs_CommandName_LE_TxTest
                 ' The parameters are read at fixed offsets 10, 12 and 14 of the hex string, so
                 ' it must hold at least 16 characters or Substring throws.
-                hexr_p = command.sCommandInHexStr.Substring(10, 2)
-                htst_p = command.sCommandInHexStr.Substring(12, 2)
-                hchn_p = command.sCommandInHexStr.Substring(14, 2)
-                Return ADB_SHELL_COMMAND_HEAD & "8 1E " & hexr_p & " " & htst_p & " " & hchn_p
+                hexChannel = command.sCommandInHexStr.Substring(10, 2)
+                hexLength = command.sCommandInHexStr.Substring(12, 2)
+                hexPayload = command.sCommandInHexStr.Substring(14, 2)
+                Return ADB_SHELL_COMMAND_HEAD & "8 1E " & hexChannel & " " & hexLength & " " & hexPayload
             Case ute.gs_CommandName_LE_RxTest
-                hchn_p = command.sCommandInHexStr.Substring(10, 2) ' Resolve pattern for channel
-                Return ADB_SHELL_COMMAND_HEAD & "8 1D " & hchn_p
+                hexChannel = command.sCommandInHexStr.Substring(10, 2) ' Resolve pattern for channel
+                Return ADB_SHELL_COMMAND_HEAD & "8 1D " & hexChannel
             Case ute.gs_CommandName_LE_TestEnd
                 ' The 150 ms pause is taken every time the TestEnd string is built, before it
                 ' is returned.
@@ -79,8 +79,8 @@ Public Class ADB
     Private Shared Function ReplaceKnownCommandFlags(ByVal commandName As String, _
                                                      ByVal CommandWithParams As String, _
                                                      ByVal sendString As String) As String
-        Dim hchn_p, hpoh_p, htyh_p, hmiz_p As String ' Channel and Test Case Pattern
-        Dim hchi_p, hpoi_p, htyi_p, hmzi_p As String ' Channel and Test Case Pattern
+        Dim hexParam1, hexParam2, hexParam3, hexParam4 As String ' The command's parameter pairs, in flag order
+        Dim decParam1, decParam2, decParam3, decParam4 As String ' Their decimal values
 
         Select Case commandName
             Case ute.gs_CommandName_LE_TxTest_2M
@@ -91,26 +91,26 @@ Public Class ADB
                         ' The parameters are the last four 2-character pairs of the command
                         ' string, for <F>, <L>, <P> and <PHY> in that order. They are read
                         ' from the end, so any prefix before them is ignored.
-                        hchn_p = CommandWithParams.Substring(CommandWithParams.Length - 8, 2)
-                        hchi_p = Convert.ToInt32(hchn_p, 16).ToString
+                        hexParam1 = CommandWithParams.Substring(CommandWithParams.Length - 8, 2)
+                        decParam1 = Convert.ToInt32(hexParam1, 16).ToString
 
-                        hpoh_p = CommandWithParams.Substring(CommandWithParams.Length - 6, 2)
-                        hpoi_p = Convert.ToInt32(hpoh_p, 16).ToString
+                        hexParam2 = CommandWithParams.Substring(CommandWithParams.Length - 6, 2)
+                        decParam2 = Convert.ToInt32(hexParam2, 16).ToString
 
-                        htyh_p = CommandWithParams.Substring(CommandWithParams.Length - 4, 2)
-                        htyi_p = Convert.ToInt32(htyh_p, 16).ToString
+                        hexParam3 = CommandWithParams.Substring(CommandWithParams.Length - 4, 2)
+                        decParam3 = Convert.ToInt32(hexParam3, 16).ToString
 
-                        hmiz_p = CommandWithParams.Substring(CommandWithParams.Length - 2, 2)
-                        hmzi_p = Convert.ToInt32(hmiz_p, 16).ToString
+                        hexParam4 = CommandWithParams.Substring(CommandWithParams.Length - 2, 2)
+                        decParam4 = Convert.ToInt32(hexParam4, 16).ToString
 
                         ' The ,H forms and the bare forms insert the hex pair as it is, and
                         ' the ,D forms insert its decimal value. Convert.ToInt32 throws
                         ' FormatException on a non-hex pair, but the pairs are parsed only
                         ' when a flag is present.
-                        sendString = sendString.Replace("<F,H>", hchn_p).Replace("<L,H>", hpoh_p).Replace("<P,H>", htyh_p).Replace("<PHY,H>", hmiz_p) ' Replaces the flag with the parameter
-                        sendString = sendString.Replace("<F>", hchn_p).Replace("<L>", hpoh_p).Replace("<P>", htyh_p).Replace("<PHY>", hmiz_p) ' Replaces the flag with the parameter
+                        sendString = sendString.Replace("<F,H>", hexParam1).Replace("<L,H>", hexParam2).Replace("<P,H>", hexParam3).Replace("<PHY,H>", hexParam4) ' Replaces the flag with the parameter
+                        sendString = sendString.Replace("<F>", hexParam1).Replace("<L>", hexParam2).Replace("<P>", hexParam3).Replace("<PHY>", hexParam4) ' Replaces the flag with the parameter
 
-                        sendString = sendString.Replace("<F,D>", hchi_p).Replace("<L,D>", hpoi_p).Replace("<P,D>", htyi_p).Replace("<PHY,D>", hmzi_p) ' Replaces the flag with the parameter
+                        sendString = sendString.Replace("<F,D>", decParam1).Replace("<L,D>", decParam2).Replace("<P,D>", decParam3).Replace("<PHY,D>", decParam4) ' Replaces the flag with the parameter
                     Else
                         Return sendString
                     End If
@@ -124,15 +124,15 @@ Public Class ADB
                         Or sendString.Contains("<MI>") Then
                         ' This works like the 2M Tx case, but with three pairs: <F>, <PHY> and
                         ' <MI>, taken from the last six characters.
-                        hchn_p = CommandWithParams.Substring(CommandWithParams.Length - 6, 2)
-                        hchi_p = Convert.ToInt32(hchn_p, 16).ToString
-                        hpoh_p = CommandWithParams.Substring(CommandWithParams.Length - 4, 2)
-                        hpoi_p = Convert.ToInt32(hpoh_p, 16).ToString
-                        htyh_p = CommandWithParams.Substring(CommandWithParams.Length - 2, 2)
-                        htyi_p = Convert.ToInt32(htyh_p, 16).ToString
-                        sendString = sendString.Replace("<F,H>", hchn_p).Replace("<PHY,H>", hpoh_p).Replace("<MI,H>", htyh_p)
-                        sendString = sendString.Replace("<F>", hchn_p).Replace("<PHY>", hpoh_p).Replace("<MI>", htyh_p)
-                        sendString = sendString.Replace("<F,D>", hchi_p).Replace("<PHY,D>", hpoi_p).Replace("<MI,D>", htyi_p)
+                        hexParam1 = CommandWithParams.Substring(CommandWithParams.Length - 6, 2)
+                        decParam1 = Convert.ToInt32(hexParam1, 16).ToString
+                        hexParam2 = CommandWithParams.Substring(CommandWithParams.Length - 4, 2)
+                        decParam2 = Convert.ToInt32(hexParam2, 16).ToString
+                        hexParam3 = CommandWithParams.Substring(CommandWithParams.Length - 2, 2)
+                        decParam3 = Convert.ToInt32(hexParam3, 16).ToString
+                        sendString = sendString.Replace("<F,H>", hexParam1).Replace("<PHY,H>", hexParam2).Replace("<MI,H>", hexParam3)
+                        sendString = sendString.Replace("<F>", hexParam1).Replace("<PHY>", hexParam2).Replace("<MI>", hexParam3)
+                        sendString = sendString.Replace("<F,D>", decParam1).Replace("<PHY,D>", decParam2).Replace("<MI,D>", decParam3)
                         Return sendString
                     Else
                         Return sendString
@@ -147,20 +147,20 @@ Public Class ADB
                         ' With params ending "0A2502", <F,H> becomes "0A" and <F,D> becomes
                         ' "10", <L,H> becomes "25" and <L,D> becomes "37", and <P,H> becomes
                         ' "02" and <P,D> becomes "2".
-                        hchn_p = CommandWithParams.Substring(CommandWithParams.Length - 6, 2)
-                        hchi_p = Convert.ToInt32(hchn_p, 16).ToString
+                        hexParam1 = CommandWithParams.Substring(CommandWithParams.Length - 6, 2)
+                        decParam1 = Convert.ToInt32(hexParam1, 16).ToString
 
-                        hpoh_p = CommandWithParams.Substring(CommandWithParams.Length - 4, 2)
-                        hpoi_p = Convert.ToInt32(hpoh_p, 16).ToString
+                        hexParam2 = CommandWithParams.Substring(CommandWithParams.Length - 4, 2)
+                        decParam2 = Convert.ToInt32(hexParam2, 16).ToString
 
-                        htyh_p = CommandWithParams.Substring(CommandWithParams.Length - 2, 2)
-                        htyi_p = Convert.ToInt32(htyh_p, 16).ToString
+                        hexParam3 = CommandWithParams.Substring(CommandWithParams.Length - 2, 2)
+                        decParam3 = Convert.ToInt32(hexParam3, 16).ToString
 
 
-                        sendString = sendString.Replace("<F,H>", hchn_p).Replace("<L,H>", hpoh_p).Replace("<P,H>", htyh_p) ' Replaces the flag with the parameter
-                        sendString = sendString.Replace("<F>", hchn_p).Replace("<L>", hpoh_p).Replace("<P>", htyh_p) ' Replaces the flag with the parameter
+                        sendString = sendString.Replace("<F,H>", hexParam1).Replace("<L,H>", hexParam2).Replace("<P,H>", hexParam3) ' Replaces the flag with the parameter
+                        sendString = sendString.Replace("<F>", hexParam1).Replace("<L>", hexParam2).Replace("<P>", hexParam3) ' Replaces the flag with the parameter
 
-                        sendString = sendString.Replace("<F,D>", hchi_p).Replace("<L,D>", hpoi_p).Replace("<P,D>", htyi_p) ' Replaces the flag with the parameter
+                        sendString = sendString.Replace("<F,D>", decParam1).Replace("<L,D>", decParam2).Replace("<P,D>", decParam3) ' Replaces the flag with the parameter
                     Else
                         Return sendString
                     End If
@@ -169,11 +169,11 @@ Public Class ADB
                 If (CommandWithParams.Length >= 2) Then 'Replace results with actual data
                     If sendString.Contains("<F,H>") Or sendString.Contains("<F,D>") Or sendString.Contains("<F>") Then
                         ' Only the last pair is used, and only for the <F> flags.
-                        hchn_p = CommandWithParams.Substring(CommandWithParams.Length - 2, 2)
-                        hchi_p = Convert.ToInt32(hchn_p, 16).ToString
-                        sendString = sendString.Replace("<F,H>", hchn_p) ' Replaces the flag with the parameter
-                        sendString = sendString.Replace("<F>", hchn_p) ' Replaces the flag with the parameter
-                        sendString = sendString.Replace("<F,D>", hchi_p) ' Replaces the flag with the parameter
+                        hexParam1 = CommandWithParams.Substring(CommandWithParams.Length - 2, 2)
+                        decParam1 = Convert.ToInt32(hexParam1, 16).ToString
+                        sendString = sendString.Replace("<F,H>", hexParam1) ' Replaces the flag with the parameter
+                        sendString = sendString.Replace("<F>", hexParam1) ' Replaces the flag with the parameter
+                        sendString = sendString.Replace("<F,D>", decParam1) ' Replaces the flag with the parameter
                         Return sendString
                     Else
                         Return sendString
@@ -439,8 +439,7 @@ Public Class ADB
                 ' <COMMANDNAME>, <INTERFACE> and <SENT>.
                 sendResult = SendSingleHCICommandStep(directMode, rCommand, cstep.sSend, cstep.sReceive)
             Catch ex As GenericException
-                Dim msgAddSTEP As String = ex.Message.Replace("<STEP>", iPnt)
-                Throw New OUTException(msgAddSTEP)
+                Throw New OUTException(ex.Message.Replace("<STEP>", iPnt))
             Catch ex As Exception
                 Throw ex
             End Try
@@ -489,8 +488,7 @@ Public Class ADB
 
         ' The command built by getStringBasedOnCommandName is written before any reading
         ' starts.
-        Dim sCommandName As String = getStringBasedOnCommandName(_rCommand)
-        Dim bWCresult As Boolean = CommandLineInterface.WriteCommand(sCommandName, True)
+        Dim bWCresult As Boolean = CommandLineInterface.WriteCommand(getStringBasedOnCommandName(_rCommand), True)
 
         Dim buffer As String = ""
 
@@ -671,9 +669,7 @@ Public Class ADB
 
             ' Any failure, including the TestCaseException from checkResponse, is rethrown as
             ' a TestCaseException that carries the inner message.
-            Dim errString As String = vbNewLine & "Command:  " & rCommand.sCommandName
-
-            Throw New TestCaseException("OUT: ERROR: Getting OUT's HCI response: failed.[" & ex.Message & "]" & vbNewLine & errString)
+            Throw New TestCaseException("OUT: ERROR: Getting OUT's HCI response: failed.[" & ex.Message & "]" & vbNewLine & vbNewLine & "Command:  " & rCommand.sCommandName)
         End Try
 
         Return retBool

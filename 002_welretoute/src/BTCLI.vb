@@ -299,7 +299,7 @@ Public Class BTCLI
         Dim originalCommandInHexString As String = rCommand.sCommandInHexStr
         ' Steps run in tree order and stop at the first result other than OK. An empty step list
         ' returns ERROR_UNKNOWN.
-        For Each step0 As cStep In Tree_Interface.tree.selectTree_Interface("BTCLI").selectInterfaceCommand(rCommand.sCommandName).stepList
+        For Each cstep As cStep In Tree_Interface.tree.selectTree_Interface("BTCLI").selectInterfaceCommand(rCommand.sCommandName).stepList
             stepCount += 1
 
             retVal = SEND_RESULT.ERROR_UNKNOWN
@@ -308,7 +308,7 @@ Public Class BTCLI
             ' values out of the previous step's text.
             rCommand.sCommandInHexStr = originalCommandInHexString
             Try
-                retVal = SendSingleHCICommandStep(rCommand, step0.sSend, step0.sReceive)
+                retVal = SendSingleHCICommandStep(rCommand, cstep.sSend, cstep.sReceive)
             Catch ex As GenericException
                 Dim msg As String = ex.Message
                 ' GenericException messages may carry a <STEP> marker. It becomes the 1-based step
@@ -392,10 +392,7 @@ Public Class BTCLI
                                             "Received: " & response & vbCrLf)
             End If
         Catch ex As Exception
-            Dim ComStr As String
-            ComStr = "Command:  " & rCommand.sCommandName & vbCrLf
-
-            Throw New TestCaseException("OUT: ERROR: Getting OUT's HCI response: failed." & "[" & ex.Message & "]" & vbCrLf & ComStr)
+            Throw New TestCaseException("OUT: ERROR: Getting OUT's HCI response: failed." & "[" & ex.Message & "]" & vbCrLf & "Command:  " & rCommand.sCommandName & vbCrLf)
 
         End Try
 
@@ -460,13 +457,13 @@ Public Class BTCLI
 
     Public Shared Sub Initialize(ByVal sConfigFile As String)
         ' Launch OUT
-        Dim reader As New XmlSerializer(GetType(CommandInterface))
+        Dim serializer As New XmlSerializer(GetType(CommandInterface))
         ' The stream is closed before launch so that the file can be truncated and written again
         ' after a successful start.
         Dim file As New FileStream(sConfigFile, FileMode.Open) 'Stream of file
         Dim launchexe As CommandInterface
         Try
-            launchexe = CType(reader.Deserialize(file), CommandInterface)
+            launchexe = CType(serializer.Deserialize(file), CommandInterface)
         Finally
             file.Close()
         End Try
@@ -475,7 +472,7 @@ Public Class BTCLI
             If CommandLineInterface.initialize(launchexe.FileName, launchexe.Arguments) Then
                 file = New FileStream(sConfigFile, FileMode.Truncate, FileAccess.ReadWrite, FileShare.Delete)
                 ' Writes the launch settings back to the configuration file.
-                reader.Serialize(file, launchexe)
+                serializer.Serialize(file, launchexe)
                 file.Close()
             End If
 

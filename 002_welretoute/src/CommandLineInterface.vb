@@ -87,10 +87,10 @@ Public Class CommandLineInterface
 
             ' The first existing location the user accepts wins; answering No moves on to the next
             ' one.
-            For commandLineInterface As Integer = 0 To commandLineInterfaceLocations.Length - 1
-                If System.IO.File.Exists(commandLineInterfaceLocations(commandLineInterface)) Then
-                    If MessageBox.Show("Command Line Interface software located. Would you like to set the launch path to the new location?" + vbCrLf + commandLineInterfaceLocations(commandLineInterface), "Failed to Launch", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, 0, False) = DialogResult.Yes Then
-                        FileName = commandLineInterfaceLocations(commandLineInterface)
+            For locationIndex As Integer = 0 To commandLineInterfaceLocations.Length - 1
+                If System.IO.File.Exists(commandLineInterfaceLocations(locationIndex)) Then
+                    If MessageBox.Show("Command Line Interface software located. Would you like to set the launch path to the new location?" + vbCrLf + commandLineInterfaceLocations(locationIndex), "Failed to Launch", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, 0, False) = DialogResult.Yes Then
+                        FileName = commandLineInterfaceLocations(locationIndex)
                         altFileLaunching = True
                         Exit For
                     End If
@@ -190,7 +190,7 @@ Public Class CommandLineInterface
     Public Shared Function ReadResponse(ByVal stepItem_Receive As String) As String
         Dim outputLine As String = ""
         Dim validateSubstring As Integer = -1
-        Dim respIsPresent As Boolean
+        Dim respIsMissing As Boolean
         Dim validateEndingSubstring As Integer = -1
         Dim readCursor As Integer = 0
         Dim validateSubstrings() As String = {}
@@ -215,20 +215,20 @@ Public Class CommandLineInterface
         Dim processTimeout As DateTime = DateTime.Now.AddSeconds(5)
         readCursor = 0
 
-        respIsPresent = True
+        respIsMissing = True
         ' Keeps polling until some output exists and every non-empty expected piece is present, or
         ' until a limit passes. On timeout whatever was collected is returned, possibly empty, so
         ' callers must check it.
-        While ((outputLine.Length() = 0) Or respIsPresent) And (DateTime.Now <= readTimeout) And (Not commandInterfaceProcess.HasExited Or DateTime.Now < processTimeout)
+        While ((outputLine.Length() = 0) Or respIsMissing) And (DateTime.Now <= readTimeout) And (Not commandInterfaceProcess.HasExited Or DateTime.Now < processTimeout)
 
             ' Every call waits at least 100 ms, even when the buffer already holds the answer.
             System.Threading.Thread.Sleep(100)
 
             outputLine = sAsynchronousBuffer
-            respIsPresent = False
+            respIsMissing = False
             For Each expectedSubstring As String In validateSubstrings
                 If (Not String.IsNullOrEmpty(expectedSubstring) And Not outputLine.Contains(expectedSubstring)) Then
-                    respIsPresent = True
+                    respIsMissing = True
                 End If
             Next
 
@@ -474,7 +474,7 @@ Public Class CommandLineInterface
                             ' character and retries; with a cap set, one failure ends the span.
                             ' Example: decimal "3000000000" overflows, "300000000" converts and
                             ' returns "11E1A300". Hex "123456789A" returns "12345678".
-                            For parsingVarStartIndexOf = stepItem_sReceiveStringDelimited.Length To 1 Step -1
+                            For attempt = stepItem_sReceiveStringDelimited.Length To 1 Step -1
                                 Try
                                     If readFormat = Format.Hexadecimal Then
                                         stepItem_sReceiveStringDelimited = Hex(Convert.ToInt32(stepItem_sReceiveStringDelimited, 16))
@@ -485,7 +485,7 @@ Public Class CommandLineInterface
                                     Return stepItem_sReceiveStringDelimited
                                 Catch ex As Exception
                                     If Not rtrimEndTrim = 0 Then
-                                        parsingVarStartIndexOf = 1 'exit condition for the loop
+                                        attempt = 1 'exit condition for the loop
                                     ElseIf stepItem_sReceiveStringDelimited.Length() > 1 Then
                                         stepItem_sReceiveStringDelimited = stepItem_sReceiveStringDelimited.Substring(0, stepItem_sReceiveStringDelimited.Length() - 1)
                                     End If

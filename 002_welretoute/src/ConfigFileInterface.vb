@@ -41,15 +41,13 @@ Public Class ConfigFileInterface
     Private Sub loadInterface()
 
         Dim tempCmmdInter As CommandInterface
-        Dim reader As XmlSerializer = New XmlSerializer(GetType(CommandInterface))
+        Dim serializer As XmlSerializer = New XmlSerializer(GetType(CommandInterface))
 
         If (File.Exists(sConfigFile) = True) Then
-            Dim retRead As CommandInterface
             Using myFileStream1 As New FileStream(sConfigFile, FileMode.Open, FileAccess.Read, FileShare.Delete)
                 ' DTDs are refused and no external resources are resolved while reading.
-                retRead = reader.Deserialize(XmlReader.Create(myFileStream1, New XmlReaderSettings With {.DtdProcessing = DtdProcessing.Prohibit, .XmlResolver = Nothing}))
+                tempCmmdInter = serializer.Deserialize(XmlReader.Create(myFileStream1, New XmlReaderSettings With {.DtdProcessing = DtdProcessing.Prohibit, .XmlResolver = Nothing}))
             End Using
-            tempCmmdInter = retRead
 
         Else
             MessageBox.Show("Config File not found: " & sConfigFile & ". Please set the input values.", "File not found", MessageBoxButtons.OK, MessageBoxIcon.Error)
@@ -87,7 +85,7 @@ Public Class ConfigFileInterface
         tempCmmdInter.FileName = TextBox_1Software.Text()
         tempCmmdInter.Arguments = TextBox_2Parameters.Text()
 
-        Dim reader1 As XmlSerializer = New XmlSerializer(GetType(CommandInterface))
+        Dim serializer As XmlSerializer = New XmlSerializer(GetType(CommandInterface))
 
         ' OpenOrCreate does not truncate, so the old file is deleted first. Otherwise a shorter
         ' XML would leave old bytes after the new end. Delete failures are ignored.
@@ -105,7 +103,7 @@ Public Class ConfigFileInterface
         End Try
 
         Dim myFileStream1 As New FileStream(sConfigFile, FileMode.OpenOrCreate, FileAccess.ReadWrite, FileShare.Delete)
-        reader1.Serialize(myFileStream1, tempCmmdInter)
+        serializer.Serialize(myFileStream1, tempCmmdInter)
         myFileStream1.Close()
 
         Me.Close()

@@ -134,7 +134,7 @@ Public Class SSH_Shell
         Dim rResult As SEND_RESULT = SEND_RESULT.ERROR_UNKNOWN
         Dim sReceivedData As String = ""
 
-        Dim m_sLogMessage As String
+        Dim sLogMessage As String
 
         prepCommand(rCommand, sendCommand, receiveCommand)
 
@@ -161,36 +161,36 @@ Public Class SSH_Shell
                 If (sReceivedData.Contains(rCommand.sCommandResponseInHex)) Then
                     rResult = SEND_RESULT.OK
                 Else
-                    m_sLogMessage = interface_name & ": Error: Failed to receive expected command response." & _
+                    sLogMessage = interface_name & ": Error: Failed to receive expected command response." & _
                         ControlChars.NewLine & "Command: " & rCommand.sCommandName & _
                         ControlChars.NewLine & "Command Type: " & rCommand.eCommandType.ToString & _
                         ControlChars.NewLine & "Sent: " & rCommand.sCommandInHexStr & _
                         ControlChars.NewLine & "Expected: " & rCommand.sCommandResponseInHex & _
                         ControlChars.NewLine & "Received: " & sReceivedData
-                    Throw New OUTException(m_sLogMessage)
+                    Throw New OUTException(sLogMessage)
                 End If
             Case COMMAND_TYPE.QUERY
                 If (sReceivedData.Contains(rCommand.sCommandResponseInHex)) Then
                     rResult = SEND_RESULT.OK
                 Else
-                    m_sLogMessage = interface_name & ": Error: Failed to receive expected command response." & _
+                    sLogMessage = interface_name & ": Error: Failed to receive expected command response." & _
                         ControlChars.NewLine & "Command: " & convertToReadableCommandName(rCommand.sCommandName) & _
                         ControlChars.NewLine & "Command Type: " & rCommand.eCommandType.ToString & _
                         ControlChars.NewLine & "Sent: " & rCommand.sCommandInHexStr & _
                         ControlChars.NewLine & "Expected: " & rCommand.sCommandResponseInHex & _
                         ControlChars.NewLine & "Received: " & sReceivedData
-                    Throw New OUTException(m_sLogMessage)
+                    Throw New OUTException(sLogMessage)
                 End If
             Case COMMAND_TYPE.QUERYRESULTAPPENDED
                 Dim sResult As String
                 If sReceivedData.Length = 0 Then
-                    m_sLogMessage = interface_name & ": Error: Failed to receive expected command response." & _
+                    sLogMessage = interface_name & ": Error: Failed to receive expected command response." & _
                         ControlChars.NewLine & "Command: " & convertToReadableCommandName(rCommand.sCommandName) & _
                         ControlChars.NewLine & "Command Type: " & rCommand.eCommandType.ToString & _
                         ControlChars.NewLine & "Sent: " & rCommand.sCommandInHexStr & _
                         ControlChars.NewLine & "Expected: " & rCommand.sCommandResponseInHex & _
                         ControlChars.NewLine & "Received: " & sReceivedData
-                    Throw New OUTException(m_sLogMessage)
+                    Throw New OUTException(sLogMessage)
                 Else
                     Try
                         sResult = checkFullCommandResponseAgainstTree(rCommand.sCommandResponseInHex, sReceivedData, CommandLineInterface.Endian.Little)
@@ -359,7 +359,6 @@ Friend Class HW_SSH
         Dim passwordAuth As Renci.SshNet.PasswordAuthenticationMethod
         Dim keyboardAuth As Renci.SshNet.KeyboardInteractiveAuthenticationMethod
         Dim connectionInfo As Renci.SshNet.ConnectionInfo
-        Dim ex As Exception
         Dim errorsFound As Boolean = False
         Dim errorDetails As String = ""
 
@@ -385,9 +384,8 @@ Friend Class HW_SSH
                                                           End Sub
             sshConnection = New Renci.SshNet.SshClient(connectionInfo)
             sshConnection.Connect()
-        Catch Exception As Exception
-            ex = Exception
-            errorDetails &= "Method 1 Error: " & Exception.GetType.Name & ControlChars.NewLine & "Message: " & Exception.Message & ControlChars.NewLine & ControlChars.NewLine
+        Catch ex As Exception
+            errorDetails &= "Method 1 Error: " & ex.GetType.Name & ControlChars.NewLine & "Message: " & ex.Message & ControlChars.NewLine & ControlChars.NewLine
             errorsFound = True
         End Try
 
@@ -399,9 +397,8 @@ Friend Class HW_SSH
                 sshConnection = New Renci.SshNet.SshClient(configuration.IPAddress, configuration.Username, configuration.Password)
                 sshConnection.Connect()
             End If
-        Catch Exception As Exception
-            ex = Exception
-            errorDetails &= "Method 2 Error: " & Exception.GetType.Name & ControlChars.NewLine & "Message: " & Exception.Message
+        Catch ex As Exception
+            errorDetails &= "Method 2 Error: " & ex.GetType.Name & ControlChars.NewLine & "Message: " & ex.Message
             Throw New Exception(errorDetails)
         End Try
 

@@ -23,7 +23,6 @@ Public Class cInterfaceLoader
         End Try
 
         interfaceTypes = assemblyDLL.GetTypes()
-        Dim result As Object
 
         Dim currentType As Type
         Dim currentInterface As Type
@@ -31,8 +30,7 @@ Public Class cInterfaceLoader
             If (currentType.IsPublic() AndAlso (currentType.Attributes() And System.Reflection.TypeAttributes.Abstract) <> System.Reflection.TypeAttributes.Abstract) Then
                 currentInterface = currentType.GetInterface(interfaceName, True)
                 If Not IsNothing(currentInterface) Then
-                    result = assemblyDLL.CreateInstance(currentType.FullName)
-                    Return result
+                    Return assemblyDLL.CreateInstance(currentType.FullName)
                 End If
             End If
         Next
