@@ -307,7 +307,7 @@ Public MustInherit Class TestCaseBase
 
 
     Public Function fnOUTTestPreparation(ByRef PS As IPowerSupply, ByRef OUTParameters As edr_out_parameters, ByVal eBTTech As bt_edr_base.BTTechnologyType, ByVal ePackettype As bt_edr_base.PacketType) As Boolean
-        Return fnOUTTestPreparation(PS, OUTParameters, eBTTech, ePackettype, 0, False)
+        Return fnOUTTestPreparation(PS, OUTParameters, eBTTech, ePackettype, bt_edr_base.LECoded.None, False)
     End Function
 
     Public Function fnOUTTestPreparation(ByRef PS As IPowerSupply, ByRef OUTParameters As edr_out_parameters, ByVal eBTTech As bt_edr_base.BTTechnologyType, ByVal ePackettype As bt_edr_base.PacketType, ByVal eLECoded As bt_edr_base.LECoded, ByVal bStableModulationIndex As Boolean) As Boolean
@@ -581,13 +581,9 @@ Public MustInherit Class TestCaseBase
     'Output: 00
     Private Function GetLeTxRxFrequencyIndexInHex(ByVal iFreq As Integer) As String
 
-        Dim rtFrequencyHexCodeString As String = "0x00"
-
         iFreq = (iFreq - 2402) / 2
 
-        rtFrequencyHexCodeString = iFreq.ToString("X2")
-
-        Return rtFrequencyHexCodeString
+        Return iFreq.ToString("X2")
     End Function
 
     Private Function getInstructionMessageforDirectTXMode(ByVal iFrequency_MHz As Integer, ByVal ePayloadpattern As Payload) As String
@@ -629,9 +625,9 @@ Public MustInherit Class TestCaseBase
 
     Public Function fnPutLEOUTInDirectTXMode(ByVal OUTParameters As edr_out_parameters, ByVal ePackettype As bt_edr_base.PacketType, ByVal iFrequency_MHz As Integer, ByVal ePayloadpattern As Payload, ByVal iPayloadLength_Byte As Integer) As Boolean
         fnPutLEOUTInDirectTXMode = True
-        Dim strHCIPayloadPartForPayloadLength As String
+        Dim strHCIPayloadPartForPayloadPattern As String
 
-        strHCIPayloadPartForPayloadLength = Me.fnGetHciHexCodeStringForPayLoad(ePayloadpattern).Replace("0x", "")
+        strHCIPayloadPartForPayloadPattern = Me.fnGetHciHexCodeStringForPayLoad(ePayloadpattern).Replace("0x", "")
         Dim Command As cOutCommands = Me.fnGetCommandInfoByName(gs_CommandName_LE_TxTest)
 
         Dim PayLoadParam As New cOutParameterSet
@@ -643,7 +639,7 @@ Public MustInherit Class TestCaseBase
             Case CONTROL_HARDWARE.HW_USB, CONTROL_HARDWARE.HW_RS232, CONTROL_HARDWARE.HW_BTCLI, CONTROL_HARDWARE.HW_ADB, CONTROL_HARDWARE.HW_CSRUSB, CONTROL_HARDWARE.HW_CSRSPI, CONTROL_HARDWARE.HW_CSRuEnergy, CONTROL_HARDWARE.HW_SSH
                 ' LE tester instruct 0x 50 20 74 <LE Transmitter Test: Tx "Frequency", Length_of_Test_Data, Packet_Payload>
 
-                Command.sCommandInHexStr = Command.sCommandInHexStr & Me.GetLeTxRxFrequencyIndexInHex(iFrequency_MHz) & iPayloadLength_Byte.ToString("X2") & strHCIPayloadPartForPayloadLength
+                Command.sCommandInHexStr = Command.sCommandInHexStr & Me.GetLeTxRxFrequencyIndexInHex(iFrequency_MHz) & iPayloadLength_Byte.ToString("X2") & strHCIPayloadPartForPayloadPattern
 
             Case CONTROL_HARDWARE.HW_TwoWire
                 '2wire does not support LE yet
@@ -663,7 +659,6 @@ Public MustInherit Class TestCaseBase
     Public Function fnPutLEOUTInDirectRXMode(ByVal OUTParameters As edr_out_parameters, ByVal ePackettype As bt_edr_base.PacketType, ByVal iFrequency_MHz As Integer) As Boolean
         fnPutLEOUTInDirectRXMode = True
 
-        Dim EMMICommand As String = "BLE_Receiver_Test " & iFrequency_MHz.ToString
         Dim Command As cOutCommands = Me.fnGetCommandInfoByName(gs_CommandName_LE_RxTest)
 
         Dim PayLoadParam As New cOutParameterSet
@@ -695,7 +690,7 @@ Public MustInherit Class TestCaseBase
                                                 ByVal ePayloadpattern As Payload, _
                                                 ByVal iPayloadLength_Byte As Integer) As Boolean
 
-        Return fnPutLEOUTInDirectTXMode_2M(OUTParameters, ePackettype, iFrequency_MHz, ePayloadpattern, iPayloadLength_Byte, 0)
+        Return fnPutLEOUTInDirectTXMode_2M(OUTParameters, ePackettype, iFrequency_MHz, ePayloadpattern, iPayloadLength_Byte, bt_edr_base.LECoded.None)
 
     End Function
 
@@ -707,9 +702,9 @@ Public MustInherit Class TestCaseBase
                                                 ByVal eLECoded As bt_edr_base.LECoded) As Boolean
 
         fnPutLEOUTInDirectTXMode_2M = True
-        Dim strHCIPayloadPartForPayloadLength As String
+        Dim strHCIPayloadPartForPayloadPattern As String
 
-        strHCIPayloadPartForPayloadLength = Me.fnGetHciHexCodeStringForPayLoad(ePayloadpattern).Replace("0x", "")
+        strHCIPayloadPartForPayloadPattern = Me.fnGetHciHexCodeStringForPayLoad(ePayloadpattern).Replace("0x", "")
 
         Dim Command As cOutCommands = Me.fnGetCommandInfoByName(gs_CommandName_LE_TxTest_2M)
 
@@ -743,7 +738,7 @@ Public MustInherit Class TestCaseBase
 
                 'LE tester instruct   0x  50 20 74       <LE Transmitter Test: Tx "Frequency", Length_of_Test_Data, Packet_Payload>
 
-                Command.sCommandInHexStr = Command.sCommandInHexStr & Me.GetLeTxRxFrequencyIndexInHex(iFrequency_MHz).Replace("0x", "") & iPayloadLength_Byte.ToString("X2") & strHCIPayloadPartForPayloadLength & intPHY.ToString("X2")
+                Command.sCommandInHexStr = Command.sCommandInHexStr & Me.GetLeTxRxFrequencyIndexInHex(iFrequency_MHz).Replace("0x", "") & iPayloadLength_Byte.ToString("X2") & strHCIPayloadPartForPayloadPattern & intPHY.ToString("X2")
             Case CONTROL_HARDWARE.HW_TwoWire
                 '2wire does not support LE yet
             Case CONTROL_HARDWARE.HW_Manual
@@ -765,10 +760,9 @@ Public MustInherit Class TestCaseBase
 
         fnPutLEOUTInDirectRXMode_2M = True
 
-        Dim EMMICommand As String = "BLE_Receiver_Test " & iFrequency_MHz.ToString
         Dim Command As cOutCommands = Me.fnGetCommandInfoByName(gs_CommandName_LE_RxTest_2M)
 
-        Dim ihardwarePhy As Integer
+        Dim iModulationIndex As Integer
         Dim intPHY As Integer = 0
 
         If ePackettype = bt_edr_base.PacketType.LE_2Mbps Then
@@ -779,22 +773,22 @@ Public MustInherit Class TestCaseBase
             intPHY = 1
         End If
 
-        ihardwarePhy = 0
+        iModulationIndex = 0
         If bStableModulationIndex Then
-            ihardwarePhy = 1
+            iModulationIndex = 1
         End If
 
         Dim PayLoadParam As New cOutParameterSet
         PayLoadParam.Frequency = iFrequency_MHz
         PayLoadParam.PHY = intPHY
-        PayLoadParam.StableModulationIndex = ihardwarePhy
+        PayLoadParam.StableModulationIndex = iModulationIndex
 
 
         Select Case Command.eControlHardware
             Case CONTROL_HARDWARE.HW_USB, CONTROL_HARDWARE.HW_RS232, CONTROL_HARDWARE.HW_BTCLI, CONTROL_HARDWARE.HW_ADB, CONTROL_HARDWARE.HW_CSRUSB, CONTROL_HARDWARE.HW_CSRSPI, CONTROL_HARDWARE.HW_CSRuEnergy, CONTROL_HARDWARE.HW_SSH
 
                 'LE tester instruct      0x  58 20 74 02 00     <LE Receiver Test 2M: Rx "Frequency", PHY, Modulation Index>
-                Command.sCommandInHexStr = Command.sCommandInHexStr & Me.GetLeTxRxFrequencyIndexInHex(iFrequency_MHz).Replace("0x", "") & intPHY.ToString("X2") & ihardwarePhy.ToString("X2")
+                Command.sCommandInHexStr = Command.sCommandInHexStr & Me.GetLeTxRxFrequencyIndexInHex(iFrequency_MHz).Replace("0x", "") & intPHY.ToString("X2") & iModulationIndex.ToString("X2")
 
             Case CONTROL_HARDWARE.HW_TwoWire
                 '2wire does not support LE yet
@@ -1309,7 +1303,6 @@ Public MustInherit Class TestCaseBase
     End Sub
 
     Private Sub Firmware_CheckAndWarn(ByVal firmwareList As String, ByVal validatedFirmwareList As String())
-        Dim warning As String = "WARNING: Current Bluetooth Tester firmware version is not a validated version. Validated Version: "
         Dim warningTriggered As Boolean = True
 
         AddReportLogEntry(firmwareList, True)
@@ -2309,13 +2302,12 @@ Public MustInherit Class TestCaseBase
     ''' reference to the function as NOTHING. This will make sure that they won't be loaded.
     ''' </summary>
     Public Function LoadTestInstruments(ByRef InstrumentConfiguration As cInstrumentConfiguration, ByRef ErrorMessage As String, ByRef SA As ISignalAnalyzer, ByRef SG1 As ISignalGenerator, ByRef BT As IBluetoothTester, ByRef SU As ISwitchUnit, ByRef PM As IPowerMeter, ByRef SGH As ISignalGenerator) As Boolean
-        Return Me.LoadTestInstruments(InstrumentConfiguration, ErrorMessage, SA, SG1, BT, SU, PM, SGH, &H3F)
+        Return Me.LoadTestInstruments(InstrumentConfiguration, ErrorMessage, SA, SG1, BT, SU, PM, SGH, LOAD_ALL)
     End Function
 
     Public Function LoadTestInstruments(ByRef InstrumentConfiguration As cInstrumentConfiguration, ByRef ErrorMessage As String, ByRef SA As ISignalAnalyzer, ByRef SG1 As ISignalGenerator, ByRef BT As IBluetoothTester, ByRef SU As ISwitchUnit, ByRef PM As IPowerMeter, ByRef SGH As ISignalGenerator, ByVal InstrumentFlag As Integer) As Boolean
         ' Utility variables.
 
-        Dim AvailablePluginList(3) As String
         Dim InstrumentDescriptor As String
 
         ' load instruments
@@ -2474,7 +2466,6 @@ Public MustInherit Class TestCaseBase
 
     Public Function LoadInstrument(ByVal Instrumenttype As InstrumentType, ByVal InstrumentName As InstrumentShortType, ByRef TheInstrument As IInstrumentBase, ByVal index As Integer) As Boolean
         Dim instrumentIndex As Integer = -1
-        Dim AvailablePluginList As New ArrayList()
         If Not m_LastInstruments Is Nothing Then
             Me.AddDetailLogEntry("Step 0.1: InstrumentsLength: " & CStr(m_instrumentConfiguration.Instruments.Length))
             Me.AddDetailLogEntry(" m_LastInstruments:" & CStr(m_LastInstruments.Length))
@@ -2501,12 +2492,12 @@ Public MustInherit Class TestCaseBase
                 End If
 
                 Try
-                    Dim generic_char_current_path_and_file_name As String = ""
+                    Dim genericConfigurationString As String = ""
 
                     If inst.InstrumentIOConfiguration = InstrumentIOConfigurationTypes.GPIB Then
-                        generic_char_current_path_and_file_name = inst.InstrumentGPIBConfiguration
+                        genericConfigurationString = inst.InstrumentGPIBConfiguration
                     ElseIf (inst.InstrumentIOConfiguration = InstrumentIOConfigurationTypes.TCPIP) Then
-                        generic_char_current_path_and_file_name = inst.InstrumentTCPIPConfiguration
+                        genericConfigurationString = inst.InstrumentTCPIPConfiguration
                     End If
 
                     If (m_LastInstruments Is Nothing) Then
@@ -2521,14 +2512,14 @@ Public MustInherit Class TestCaseBase
                     End If
 
                     If InstrumentName = InstrumentShortType.SG_L AndAlso instrumentIndex > -1 Then
-                        If inst.InstrumentDllFile.Equals(m_LastBT_FileName(instrumentIndex)) And inst.InstrumentIOConfiguration = CType(m_LastInstruments(instrumentIndex), Instrument).InstrumentIOConfiguration And generic_char_current_path_and_file_name.Equals(m_LastBT_ConnectionString(instrumentIndex)) Then
+                        If inst.InstrumentDllFile.Equals(m_LastBT_FileName(instrumentIndex)) And inst.InstrumentIOConfiguration = CType(m_LastInstruments(instrumentIndex), Instrument).InstrumentIOConfiguration And genericConfigurationString.Equals(m_LastBT_ConnectionString(instrumentIndex)) Then
                             Me.AddDetailLogEntry("Identified Step 2.1A: SG_L Matches to BT. Set to BT instrument")
                             TheInstrument = DirectCast(m_LastInstruments(instrumentIndex), IInstrumentBase)
                             GoTo ConfigureInstrument
                         End If
                     End If
 
-                    If gbBTTCPIP_KeepConnectionOpen AndAlso (inst.InstrumentDllFile.Equals(m_LastBT_FileName(k)) And inst.InstrumentIOConfiguration = InstrumentIOConfigurationTypes.TCPIP And generic_char_current_path_and_file_name.Equals(m_LastBT_ConnectionString(k))) Then
+                    If gbBTTCPIP_KeepConnectionOpen AndAlso (inst.InstrumentDllFile.Equals(m_LastBT_FileName(k)) And inst.InstrumentIOConfiguration = InstrumentIOConfigurationTypes.TCPIP And genericConfigurationString.Equals(m_LastBT_ConnectionString(k))) Then
                         If InstrumentName = InstrumentShortType.BT Or InstrumentName = InstrumentShortType.SA Or InstrumentName = InstrumentShortType.SU Or InstrumentName = InstrumentShortType.SG_L Or InstrumentName = InstrumentShortType.SG_H Or InstrumentName = InstrumentShortType.PM Then
                             Me.AddDetailLogEntry("Identified Step 2.1: TCPIP Connection Open - Use Previous Instance")
                             TheInstrument = DirectCast(m_LastInstruments(k), IInstrumentBase)
@@ -2537,7 +2528,7 @@ Public MustInherit Class TestCaseBase
                         Me.AddDetailLogEntry("Step 0.2: TCPIP Keep Connection Check - gbBTTCPIP_KeepConnectionOpen: " & CStr(gbBTTCPIP_KeepConnectionOpen) & vbNewLine &
                                     " ;inst.InstrumentDllFile:" & inst.InstrumentDllFile & " ;m_LastBT_FileName(x):" & m_LastBT_FileName(k) & vbNewLine &
                                     " ;inst.InstrumentIOConfiguration:" & inst.InstrumentIOConfiguration.ToString("g") & vbNewLine &
-                                    " ;InstrumentGenericConfigurationString:" & generic_char_current_path_and_file_name & " ;m_LastBT_ConnectionString(x):" & m_LastBT_ConnectionString(k))
+                                    " ;InstrumentGenericConfigurationString:" & genericConfigurationString & " ;m_LastBT_ConnectionString(x):" & m_LastBT_ConnectionString(k))
 
                         Dim myAssembly As System.Reflection.Assembly
                         myAssembly = Reflection.Assembly.LoadFrom(gsTestInstrumentPath & inst.InstrumentDllFile)
@@ -2550,7 +2541,7 @@ Public MustInherit Class TestCaseBase
 ConfigureInstrument:
                     Me.AddDetailLogEntry("Identified Step 4: Set Configuration & Name")
 
-                    TheInstrument.Configuration(inst.InstrumentRFPortConfiguration, inst.InstrumentIOConfiguration, generic_char_current_path_and_file_name)
+                    TheInstrument.Configuration(inst.InstrumentRFPortConfiguration, inst.InstrumentIOConfiguration, genericConfigurationString)
 
                     'don't let dev with simulation license access hard inst.
                     If Not (TheInstrument.Simulated()) Then
@@ -2579,7 +2570,7 @@ ConfigureInstrument:
 
                         m_LastInstruments(k) = TheInstrument
                         m_LastBT_FileName(k) = inst.InstrumentDllFile
-                        m_LastBT_ConnectionString(k) = generic_char_current_path_and_file_name
+                        m_LastBT_ConnectionString(k) = genericConfigurationString
                     Else
                         Return False
                     End If
@@ -2981,7 +2972,7 @@ Continue_Test:
     ''' <returns></returns>
     ''' <remarks></remarks>
     Private Function CalculateUnmodulatedPart_BLE(ByVal SA As ISignalAnalyzer, ByVal PacketType As bt_edr_base.PacketType, ByVal TX_freq As Integer, ByVal iPowerClass As Integer) As Double
-        Dim AccessCode As String = "10010100100000100110111010001110"
+        Dim AccessCode As String = gC_LE_TestSyncWord
         Dim Preamble As String = "10101010"
         Dim PreambleExp0 As String = "01010101"
         Dim AccessCodeSequence As String = ""
@@ -3095,7 +3086,7 @@ Continue_Test:
                 bRetryNeeded = True
                 ErrorString = ex.Message
                 SA.Close()
-                Me.LoadTestInstruments(Me.m_instrumentConfiguration, ErrorString, SA, Nothing, Nothing, Nothing, Nothing, Nothing, 4)
+                Me.LoadTestInstruments(Me.m_instrumentConfiguration, ErrorString, SA, Nothing, Nothing, Nothing, Nothing, Nothing, LOAD_SA)
             End Try
         Loop While bRetryNeeded And nRetryMaxCount >= 0
 
@@ -3122,7 +3113,7 @@ Continue_Test:
                 bRetryNeeded = True
                 ErrorString = ex.Message
                 SA.Close()
-                Me.LoadTestInstruments(Me.m_instrumentConfiguration, ErrorString, SA, Nothing, Nothing, Nothing, Nothing, Nothing, 4)
+                Me.LoadTestInstruments(Me.m_instrumentConfiguration, ErrorString, SA, Nothing, Nothing, Nothing, Nothing, Nothing, LOAD_SA)
             End Try
         Loop While bRetryNeeded And nRetryMaxCount >= 0
 
@@ -3359,7 +3350,7 @@ Continue_Test:
     End Function
 
     Protected Overridable Function fnGetTxRxFrequencyPartner(ByVal nFreq As Integer) As Integer
-        Return fnGetTxRxFrequencyPartner(nFreq, 0)
+        Return fnGetTxRxFrequencyPartner(nFreq, bt_edr_base.LoopbackMode.Loopback)
     End Function
 
     Protected Overridable Function fnGetTxRxFrequencyPartner(ByVal nFreq As Integer, ByVal testMode As bt_edr_base.LoopbackMode) As Integer
@@ -3791,8 +3782,7 @@ Continue_Test:
         Try
             If System.IO.File.Exists(filename) Then
                 Dim userData = XElement.Load(filename)
-                Dim operatorName As String = userData.DescendantsAndSelf("UserName").Value
-                Return operatorName
+                Return userData.DescendantsAndSelf("UserName").Value
             End If
         Catch ex As Exception
             AddDetailLogEntry("Regarding opening " & filename & ", there was this exception: " & Environment.NewLine & ex.ToString())
