@@ -23,8 +23,7 @@ Public Class cRFPath_Compensation_Controller
     Private m_reffreqMode As RefFreqMode
 
     ''' <summary>
-    ''' Eleven entries, indices 0 to 10, one per RFPath value. The Execute_* methods hard-code these
-    ''' indices.
+    ''' Eleven entries, indices 0 to 10, one per RFPath value.
     ''' </summary>
     Private _crfpath_compensation(10) As cRFPath_Compensation
 
@@ -331,7 +330,7 @@ Public Class cRFPath_Compensation_Controller
     End Function
     ''' <summary>
     ''' Finds the configured instrument whose name matches InstrumentName and loads its DLL. It then
-    ''' creates the first plugin type that ExamineAssembly finds for the interface of
+    ''' creates the first plugin type that cInterfaceLoader finds for the interface of
     ''' Instrumenttype. Returns False if no entry matches, if an entry without a name comes first,
     ''' or if Initialize fails.
     ''' </summary>
@@ -342,8 +341,6 @@ Public Class cRFPath_Compensation_Controller
         ) As Boolean
 
         Dim myInstrument As Instrument
-
-        Dim allPlugins As System.Collections.ArrayList = New System.Collections.ArrayList()
 
         Dim myInstrumentAssembly As Assembly
 
@@ -536,7 +533,7 @@ Public Class cRFPath_Compensation_Controller
         Return True
     End Function
     Private Function Execute_SG(ByVal _as_reference As Boolean) As Boolean
-        Dim _index As Integer = 0
+        Dim _index As Integer = RFPath.SG
 
         m_SU.Reset()
 
@@ -617,7 +614,7 @@ Public Class cRFPath_Compensation_Controller
         Return False
     End Function
     Private Function Execute_OUT_CABLE(ByVal _as_reference As Boolean) As Boolean
-        Dim _index As Integer = 1
+        Dim _index As Integer = RFPath.OUT_CABLE
 
         m_SU.Reset()
 
@@ -683,7 +680,7 @@ Public Class cRFPath_Compensation_Controller
 
     End Function
     Private Function Execute_BT(ByVal _as_reference As Boolean) As Boolean
-        Dim _index As Integer = 2
+        Dim _index As Integer = RFPath.BT
 
         ' The tester transmits at this level, and the analyzer reference level is set 10 above it,
         ' at -20.
@@ -748,7 +745,7 @@ Public Class cRFPath_Compensation_Controller
                         m_BT.RFGen_SetFrequency(.Frequency)
 
                         m_SA.TraceType(1) = TraceMode.tmCLEARWRITE
-                        m_SA.CenterFrequency = CDbl(.Frequency)
+                        m_SA.CenterFrequency = .Frequency
                         m_SA.TraceType(1) = TraceMode.tmMAXHOLD
                         m_SA.TraceDetector(1) = SpectrumAnalyzerDetector.SAMPLE
                         m_SA.TraceDetector(1) = SpectrumAnalyzerDetector.AVERAGE
@@ -797,7 +794,7 @@ Public Class cRFPath_Compensation_Controller
         Return False
     End Function
     Private Function Execute_OUT_SA(ByVal _as_reference As Boolean) As Boolean
-        Dim _index As Integer = 3
+        Dim _index As Integer = RFPath.OUT_SA
 
         m_SU.Reset()
 
@@ -845,7 +842,7 @@ Public Class cRFPath_Compensation_Controller
                         'Ref level set to 0 dBm
                         System.Threading.Thread.Sleep(500)
                         'SA
-                        m_SA.CenterFrequency = CDbl(.Frequency)
+                        m_SA.CenterFrequency = .Frequency
 
                         m_SA.Sweep(10)
 
@@ -894,7 +891,7 @@ Public Class cRFPath_Compensation_Controller
     End Function
     Private Function Execute_OUT_BT_A(ByVal _as_reference As Boolean) As Boolean
 
-        Dim _index As Integer = 4
+        Dim _index As Integer = RFPath.OUT_BT_A
 
         m_SU.Reset()
 
@@ -984,7 +981,7 @@ Public Class cRFPath_Compensation_Controller
     End Function
     Private Function Execute_OUT_BT_B(ByVal _as_reference As Boolean) As Boolean
 
-        Dim _index As Integer = 5
+        Dim _index As Integer = RFPath.OUT_BT_B
 
         m_SU.Reset()
         m_SU.Activate_direct_pass()
@@ -1049,7 +1046,7 @@ Public Class cRFPath_Compensation_Controller
         Return False
     End Function
     Private Function Execute_SG_OUT(ByVal _as_reference As Boolean) As Boolean
-        Dim _index As Integer = 6
+        Dim _index As Integer = RFPath.SG_OUT
 
         m_SU.Reset()
         m_SU.Activate_low_frequencies_Interferer()
@@ -1115,7 +1112,7 @@ Public Class cRFPath_Compensation_Controller
         Return False
     End Function
     Private Function Execute_SG_LOW_DIRECT_OUT(ByVal _as_reference As Boolean) As Boolean
-        Dim _index As Integer = 7
+        Dim _index As Integer = RFPath.SG_LOW_DIRECT_OUT
 
         m_SU.Reset()
         m_SU.Activate_low_frequencies_Interferer_with_low_pass_filter()
@@ -1178,7 +1175,7 @@ Public Class cRFPath_Compensation_Controller
         Return False
     End Function
     Private Function Execute_SG_LOW_COMBINE_OUT(ByVal _as_reference As Boolean) As Boolean
-        Dim _index As Integer = 8
+        Dim _index As Integer = RFPath.SG_LOW_COMBINE_OUT
 
         m_SU.Reset()
         m_SU.Activate_both_Interferers()
@@ -1236,7 +1233,7 @@ Public Class cRFPath_Compensation_Controller
 
     End Function
     Private Function Execute_SG_HIGH_DIRECT_OUT(ByVal _as_reference As Boolean) As Boolean
-        Dim _index As Integer = 9
+        Dim _index As Integer = RFPath.SG_HIGH_DIRECT_OUT
         ' Without the high-frequency generator (not loaded) the path is not performed.
         If m_SG_HIGH Is Nothing Then Return False
 
@@ -1300,7 +1297,7 @@ Public Class cRFPath_Compensation_Controller
 
     End Function
     Private Function Execute_SG_HIGH_COMBINE_OUT(ByVal _as_reference As Boolean) As Boolean
-        Dim _index As Integer = 10
+        Dim _index As Integer = RFPath.SG_HIGH_COMBINE_OUT
         ' Without the high-frequency generator (not loaded) the path is not performed.
         If m_SG_HIGH Is Nothing Then Return False
 
@@ -1548,8 +1545,6 @@ Public Class cRFPath_Compensation_Controller
         Dim _string As String = ""
         Dim _enumstring As String
         Dim _linestring As String
-        Dim _enum_index(0) As Integer
-        ReDim _enum_index([Enum].GetValues(GetType(RFPath)).Length)
         Dim _rfpath As RFPath, _index As Integer
         For Each _rfpath In [Enum].GetValues(GetType(RFPath))
             _index = _rfpath

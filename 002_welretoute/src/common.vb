@@ -158,8 +158,7 @@ Public Class cRFPath_Compensation
 
     Public ReadOnly Property FileName As String
         Get
-            Dim path As String = (gsCalFilePath & FileName_NoPath)
-            Return path
+            Return (gsCalFilePath & FileName_NoPath)
         End Get
     End Property
 
@@ -168,14 +167,12 @@ Public Class cRFPath_Compensation
             ' The file name is built from the enum value and name. For example, value 5 gives
             ' "rfpc_05_" followed by the lower-case enum name and ".xml". Renumbering or renaming
             ' a path changes which file is loaded.
-            Dim path As String = "rfpc_" & CInt(_RFPath).ToString("00") & "_" & _RFPath.ToString.ToLower & ".xml"
-            Return path
+            Return "rfpc_" & CInt(_RFPath).ToString("00") & "_" & _RFPath.ToString.ToLower & ".xml"
         End Get
     End Property
     Public ReadOnly Property Report_FileName As String
         Get
-            Dim path As String = (gsCalFilePath & Report_FileName_NoPath)
-            Return path
+            Return (gsCalFilePath & Report_FileName_NoPath)
         End Get
     End Property
 
@@ -183,7 +180,7 @@ Public Class cRFPath_Compensation
         Get
             ' The timestamp is only precise to the second, so two reports for the same path,
             ' progress and error written in the same second get the same name.
-            Dim path As String = "RFPC_REPORT--" & _
+            Return "RFPC_REPORT--" & _
                 String.Format("{0:yyyy_MM_dd}--{0:HH_mm_ss}", Now) & _
                 "--" & _
                 CInt(_RFPath).ToString("00") & "_" & _
@@ -191,8 +188,6 @@ Public Class cRFPath_Compensation
                 _progress.ToString.ToUpper & "_" & _
                 _error_.ToString.ToUpper & _
                 ".rtf"
-
-            Return path
         End Get
     End Property
     Public ReadOnly Property Length As Integer
@@ -391,7 +386,7 @@ Public Class cRFPath_Compensation
 
     Private Function Assign_Tags() As Boolean
         Dim dir As String = Path.GetFullPath(gsStartPath + "\RFPC Resources\_connections\")
-        Dim rfpath_index As Integer = CInt(Me._RFPath)
+        Dim rfpath_index As Integer = Me._RFPath
         Select Case Me._RFPath
             Case RFPath.SG
                 _rfpath_tag = rfpath_index.ToString("00") & " - Signal Generator (" & Me._RFPath.ToString & ")"
@@ -479,11 +474,10 @@ Public Class cRFPath_Compensation
         _dialog_title = "RF Path Compensation : " & _rfpath_tag
 
         Dim tokens As String()
-        Dim tokenstring As String = _rfpath_tag
         ' The node name is the tag text before "(". For example, "NN - Bluetooth Tester (BT)"
         ' gives "NN - Bluetooth Tester". This relies on _rfpath_tag having been set in the Select
         ' above.
-        tokens = tokenstring.Split("("c)
+        tokens = _rfpath_tag.Split("("c)
         _rfpath_nodename = tokens(0).Trim
 
         Return True
@@ -547,8 +541,6 @@ Public Class cRFPath_Compensation
     Private Function ReAssign_Data() As Boolean
 
         Try
-            Dim tempnfrequencies As Integer = _nfrequencies
-            Dim copying_flag As Boolean = False
             ' A new array is built at the current span, and the old array is only searched.
             ' Frequencies are matched by exact Double equality, so any drift in start or step
             ' leaves the points unmatched.
@@ -675,9 +667,9 @@ Public Class cRFPath_Compensation
     ''' </summary>
     Public Function Get_IndexByFreq(ByVal _freq As Double) As Integer
         Dim result As Integer = -1
-        For cnt3 As Integer = 0 To _nfrequencies - 1
-            If (_freq = _RFPath_Compensation_Data(cnt3).Frequency) Then
-                Return (cnt3)
+        For i As Integer = 0 To _nfrequencies - 1
+            If (_freq = _RFPath_Compensation_Data(i).Frequency) Then
+                Return (i)
             End If
         Next
 
@@ -685,10 +677,9 @@ Public Class cRFPath_Compensation
     End Function
 
     Public Function Get_DataByFreq(ByVal _freq As Double) As RFPath_Compensation_Data
-        Dim idx As Integer = Get_IndexByFreq(_freq)
         ' If the frequency is not in the span, the index is -1 and the array access throws
         ' IndexOutOfRangeException.
-        Return (_RFPath_Compensation_Data(idx))
+        Return (_RFPath_Compensation_Data(Get_IndexByFreq(_freq)))
     End Function
 End Class
 #End Region
