@@ -181,7 +181,6 @@ Public Class CSR_USB_Shell
 
         Dim connection As String = USB_LoadConnection()
         checkServiceChannelIsActive()
-        Dim bCurrentConnection As Boolean = False
 
         If Not String.IsNullOrEmpty(connection) Then
             ' The saved connection is tried first. Enumeration runs only while ihandle is still 0
@@ -379,8 +378,8 @@ Public Class CSR_USB_Shell
         sError = ""
         ' Same rule as the USB path, but here the status message wins when both fail, and the
         ' thrown text carries the accumulated debug log.
-        If status <> 1 Or ihandle = 0 Then
-            If status <> 1 Then
+        If status <> SPI_OK Or ihandle = 0 Then
+            If status <> SPI_OK Then
                 sError = "Error with the returned status from the device. status <> 1"
             ElseIf ihandle = 0 Then
                 sError = "Failed to establish connection to OUT. Handle returned 0"
@@ -397,7 +396,6 @@ Public Class CSR_USB_Shell
 
         Dim connection As String = SPI_LoadConnection()
         checkServiceChannelIsActive()
-        Dim bCurrentConnection As Boolean = False
 
         If Not String.IsNullOrEmpty(connection) Then
             ihandle = CSR_TEDirect_SPI_openTestEngineSpiTrans(connection, 0)
@@ -486,16 +484,16 @@ Public Class CSR_USB_Shell
 
     Public Shared Sub SPI_QueryDevice(ByRef ports As String(), ByRef trans As String())
         Dim count As UShort
-        Dim s_res As String = ""
+        Dim sPorts As String = ""
         Dim status As Integer
-        Dim s_res2 As String = ""
+        Dim sTrans As String = ""
         checkServiceChannelIsActive()
-        status = CSR_TEDirect_SPI_teGetAvailableSpiPorts(maxLen, s_res, s_res2, count)
+        status = CSR_TEDirect_SPI_teGetAvailableSpiPorts(maxLen, sPorts, sTrans, count)
 
         ' Both outputs are comma-separated lists. Empty entries are dropped, so an empty reply
         ' gives empty arrays and the callers skip the second open.
-        ports = s_res.Split({","}, StringSplitOptions.RemoveEmptyEntries)
-        trans = s_res2.Split({","}, StringSplitOptions.RemoveEmptyEntries)
+        ports = sPorts.Split({","}, StringSplitOptions.RemoveEmptyEntries)
+        trans = sTrans.Split({","}, StringSplitOptions.RemoveEmptyEntries)
 
 
         Return
@@ -567,9 +565,6 @@ Public Class CSR_USB_Shell
         ' unspecified".
         Dim status As Integer = -99
 
-        Dim command_disable_reset_radiotest As UShort = 0
-        Dim command_reset_radiotest As UShort = 1
-        Dim command_enable_radiotest As UShort = 2
         Dim radioChannel As Byte = 1
         Dim txLength As Byte = 37
         Dim txPayload As Byte = 0
@@ -629,17 +624,16 @@ Public Class CSR_USB_Shell
                     sDebugModeLastReceived &= vbNewLine & "Rx Start: " & status.ToString() & ": " & UE_ReturnErrorMessage(status)
 
                 Case gs_CommandName_LE_TestEnd
-                    ' These receive the RSSI average and reserved outputs of the results call;
-                    ' their values are not used afterwards.
-                    Dim rfChannelsTxLen As Short = 1
-                    Dim rfChannelsPayload As UShort = 1
+                    ' The results call's RSSI average and reserved outputs are not used afterwards.
+                    Dim rssiAverage As Short = 1
+                    Dim reserved As UShort = 1
 
 
                     System.Threading.Thread.Sleep(150)
                     status = CSR_TEDirect_uEnergy_uetRadRxGetResults(ihandle_uE, _
                                                     directModePacketCount, _
-                                                    rfChannelsTxLen, _
-                                                    rfChannelsPayload)
+                                                    rssiAverage, _
+                                                    reserved)
                     ' Results are read before the stop call. The test is stopped either way, and
                     ' the status checked below is the first failure of the two calls.
                     Dim stopStatus As Integer = CSR_TEDirect_uEnergy_uetRadStop(ihandle_uE)
@@ -733,7 +727,6 @@ Public Class CSR_USB_Shell
         Dim setup As CSR_uEnergy_Config = UE_LoadConnection()
 
         Dim status As Integer = UET_ERR_GENERAL
-        Dim bCurrentConnection As Boolean = False
 
         checkServiceChannelIsActive()
 
@@ -846,14 +839,14 @@ Public Class CSR_USB_Shell
 
     Public Shared Sub UE_QueryDevice(ByRef ports As String(), ByRef trans As String())
         Dim count As UShort
-        Dim s_res As String = ""
+        Dim sPorts As String = ""
         Dim status As Integer
-        Dim s_res2 As String = ""
+        Dim sTrans As String = ""
         checkServiceChannelIsActive()
-        status = CSR_TEDirect_uEnergy_uetGetTransports(maxLen, s_res, s_res2, count)
+        status = CSR_TEDirect_uEnergy_uetGetTransports(maxLen, sPorts, sTrans, count)
 
-        ports = s_res.Split({","}, StringSplitOptions.RemoveEmptyEntries)
-        trans = s_res2.Split({","}, StringSplitOptions.RemoveEmptyEntries)
+        ports = sPorts.Split({","}, StringSplitOptions.RemoveEmptyEntries)
+        trans = sTrans.Split({","}, StringSplitOptions.RemoveEmptyEntries)
 
 
         Return

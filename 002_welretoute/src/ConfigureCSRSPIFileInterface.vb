@@ -38,7 +38,7 @@ Public Class ConfigureCSRSPIFileInterface
         ' Run a little test to see if things are working properly.
 
         Dim hTestEngine As Integer
-        Dim errorCode As Integer
+        Dim statusWidth As Integer
         Dim errorCodeInt As Integer = 0
         Dim errorLog As String = ""
         Dim errorString As String = ""
@@ -54,52 +54,52 @@ Public Class ConfigureCSRSPIFileInterface
         hTestEngine = CSR_TEDirect_SPI_openTestEngineSpiTrans(ComboBox1.Text, 0)
 
         ' Only used as the PadLeft width so codes line up in the message, e.g. "7" becomes "  7".
-        errorCode = 3
+        statusWidth = 3
         numPackets = 1
 
         'If connecting, read the error codes
         If (hTestEngine <> 0) Then
-            Dim stopStatus As UInt16 = 0
-            Dim phy1MStatus As UInt16 = 1
-            Dim phy2MStatus As UInt16 = 2
-            Dim phy1MorCoded As Byte = 1
-            Dim channel As Byte = 37
-            Dim reuse As Byte = 0
-            Dim endLoop As Integer = 1000
+            Dim commandStop As UInt16 = 0
+            Dim commandRxStart As UInt16 = 1
+            Dim commandTxStart As UInt16 = 2
+            Dim channel As Byte = 1
+            Dim txLength As Byte = 37
+            Dim txPayload As Byte = 0
+            Dim countTimeout As Integer = 1000
 
             ' errorLog collects the handle, then each return code in call order: TX start, TX
             ' stop, RX start, RX stop, packet count, close.
             errorLog &= hTestEngine.ToString()
-            errorString &= "Open Handle: " & vbTab & vbTab & hTestEngine.ToString().PadLeft(errorCode) & ": Success"
+            errorString &= "Open Handle: " & vbTab & vbTab & hTestEngine.ToString().PadLeft(statusWidth) & ": Success"
 
 
             ' Each start is followed by a stop call with status 0 before the next start; the
             ' packet count is read only after RX has stopped.
-            errorCodeInt = CSR_TEDirect_SPI_radiotestBle(hTestEngine, phy2MStatus, phy1MorCoded, channel, reuse)
+            errorCodeInt = CSR_TEDirect_SPI_radiotestBle(hTestEngine, commandTxStart, channel, txLength, txPayload)
             errorLog &= ", " & errorCodeInt.ToString()
-            errorString &= vbCrLf & "TX Start: " & vbTab & vbTab & errorCodeInt.ToString().PadLeft(errorCode) & ": " & SPI_ReturnErrorMessage(errorCodeInt)
+            errorString &= vbCrLf & "TX Start: " & vbTab & vbTab & errorCodeInt.ToString().PadLeft(statusWidth) & ": " & SPI_ReturnErrorMessage(errorCodeInt)
 
-            errorCodeInt = CSR_TEDirect_SPI_radiotestBle(hTestEngine, stopStatus, phy1MorCoded, channel, reuse)
+            errorCodeInt = CSR_TEDirect_SPI_radiotestBle(hTestEngine, commandStop, channel, txLength, txPayload)
             errorLog &= ", " & errorCodeInt.ToString()
-            errorString &= vbCrLf & "TX Stop: " & vbTab & vbTab & errorCodeInt.ToString().PadLeft(errorCode) & ": " & SPI_ReturnErrorMessage(errorCodeInt)
+            errorString &= vbCrLf & "TX Stop: " & vbTab & vbTab & errorCodeInt.ToString().PadLeft(statusWidth) & ": " & SPI_ReturnErrorMessage(errorCodeInt)
 
-            errorCodeInt = CSR_TEDirect_SPI_radiotestBle(hTestEngine, phy1MStatus, phy1MorCoded, channel, reuse)
+            errorCodeInt = CSR_TEDirect_SPI_radiotestBle(hTestEngine, commandRxStart, channel, txLength, txPayload)
             errorLog &= ", " & errorCodeInt.ToString()
-            errorString &= vbCrLf & "RX Start: " & vbTab & vbTab & errorCodeInt.ToString().PadLeft(errorCode) & ": " & SPI_ReturnErrorMessage(errorCodeInt)
+            errorString &= vbCrLf & "RX Start: " & vbTab & vbTab & errorCodeInt.ToString().PadLeft(statusWidth) & ": " & SPI_ReturnErrorMessage(errorCodeInt)
 
-            errorCodeInt = CSR_TEDirect_SPI_radiotestBle(hTestEngine, stopStatus, phy1MorCoded, channel, reuse)
+            errorCodeInt = CSR_TEDirect_SPI_radiotestBle(hTestEngine, commandStop, channel, txLength, txPayload)
             errorLog &= ", " & errorCodeInt.ToString()
-            errorString &= vbCrLf & "RX Stop: " & vbTab & vbTab & errorCodeInt.ToString().PadLeft(errorCode) & ": " & SPI_ReturnErrorMessage(errorCodeInt)
+            errorString &= vbCrLf & "RX Stop: " & vbTab & vbTab & errorCodeInt.ToString().PadLeft(statusWidth) & ": " & SPI_ReturnErrorMessage(errorCodeInt)
 
 
-            errorCodeInt = CSR_TEDirect_SPI_hqGetBleRxPktCount(hTestEngine, endLoop, numPackets)
+            errorCodeInt = CSR_TEDirect_SPI_hqGetBleRxPktCount(hTestEngine, countTimeout, numPackets)
             errorLog &= ", " & errorCodeInt.ToString()
-            errorString &= vbCrLf & "RX Packets: " & vbTab & vbTab & errorCodeInt.ToString().PadLeft(errorCode) & ": " & SPI_ReturnErrorMessage(errorCodeInt)
+            errorString &= vbCrLf & "RX Packets: " & vbTab & vbTab & errorCodeInt.ToString().PadLeft(statusWidth) & ": " & SPI_ReturnErrorMessage(errorCodeInt)
 
             ' The handle is closed only on this path, since a zero handle was never opened.
             errorCodeInt = CSR_TEDirect_SPI_closeTestEngine(hTestEngine)
             errorLog &= ", " & errorCodeInt.ToString()
-            errorString &= vbCrLf & "Close: " & vbTab & vbTab & errorCodeInt.ToString().PadLeft(errorCode) & ": " & SPI_ReturnErrorMessage(errorCodeInt)
+            errorString &= vbCrLf & "Close: " & vbTab & vbTab & errorCodeInt.ToString().PadLeft(statusWidth) & ": " & SPI_ReturnErrorMessage(errorCodeInt)
         End If
 
         'Save the user input for a particular usb entry
@@ -111,7 +111,7 @@ Public Class ConfigureCSRSPIFileInterface
         Else
             If numPackets = 1 Then numPackets = 0
             ' errorString is still empty here, so this is its only line.
-            errorString &= "Open Handle: " & vbTab & vbTab & hTestEngine.ToString().PadLeft(errorCode) & ": Error"
+            errorString &= "Open Handle: " & vbTab & vbTab & hTestEngine.ToString().PadLeft(statusWidth) & ": Error"
 
             MessageBox.Show(Me, "Failed to connect. Handle: " & hTestEngine.ToString() & vbCrLf & " Status Code: " & errorLog & vbCrLf & " Returned Packets: " & numPackets.ToString() & vbCrLf & vbCrLf & errorString, "LorroTro Automation Explorer")
         End If

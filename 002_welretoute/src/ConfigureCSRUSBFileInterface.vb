@@ -49,41 +49,41 @@ Public Class ConfigureCSRUSBFileInterface
             Dim interfaceHandle As Integer
             Dim interfaceType As Integer = 2
             Dim interfaceConnect As String = ComboBox1.Text
-            Dim timeout As UInteger = 0
-            Dim inters As Integer = 1000
-            Dim outters As Integer = 2000
+            Dim dataRate As UInteger = 0
+            Dim retryTimeOut As Integer = 1000
+            Dim usbTimeOut As Integer = 2000
             Dim errorVal As Integer = 0
             Dim bleRxPktCount As UShort = 1
 
-            interfaceHandle = CSR_USB_Shell.CSR_TEDirect_USB_openTestEngine(interfaceType, interfaceConnect, timeout, inters, outters)
+            interfaceHandle = CSR_USB_Shell.CSR_TEDirect_USB_openTestEngine(interfaceType, interfaceConnect, dataRate, retryTimeOut, usbTimeOut)
 
             ' The Integer handle is treated as a Boolean, so any nonzero handle counts as an open
             ' engine.
             If interfaceHandle Then
-                Dim txFrequency2 As UShort = 2
-                Dim txFrequency0 As UShort = 0
-                Dim txFrequency1 As UShort = 1
-                Dim testMode As Byte = 1
-                Dim txtestDataPattern As Byte = 37
-                Dim testDataLength As Byte = 0
+                Dim commandTxStart As UShort = 2
+                Dim commandStop As UShort = 0
+                Dim commandRxStart As UShort = 1
+                Dim channel As Byte = 1
+                Dim txLength As Byte = 37
+                Dim txPayload As Byte = 0
                 ' The radio test calls take the handle widened to Long. The close call takes the
                 ' original Integer.
                 Dim handle As Long = interfaceHandle
-                Dim inter As Integer = 1000
+                Dim countTimeout As Integer = 1000
 
                 ' Each status is packed as one decimal digit, oldest first. For example, statuses
                 ' 0,0,1,0,0,0 give 1000. This only reads back digit by digit while every call
                 ' returns 0 to 9.
-                errorVal = CSR_USB_Shell.CSR_TEDirect_USB_radiotestBle(handle, txFrequency2, testMode, txtestDataPattern, testDataLength)
+                errorVal = CSR_USB_Shell.CSR_TEDirect_USB_radiotestBle(handle, commandTxStart, channel, txLength, txPayload)
                 errorVal = errorVal * 10
-                errorVal = errorVal + CSR_USB_Shell.CSR_TEDirect_USB_radiotestBle(handle, txFrequency0, testMode, txtestDataPattern, testDataLength)
+                errorVal = errorVal + CSR_USB_Shell.CSR_TEDirect_USB_radiotestBle(handle, commandStop, channel, txLength, txPayload)
                 errorVal = errorVal * 10
-                errorVal = errorVal + CSR_USB_Shell.CSR_TEDirect_USB_radiotestBle(handle, txFrequency1, testMode, txtestDataPattern, testDataLength)
+                errorVal = errorVal + CSR_USB_Shell.CSR_TEDirect_USB_radiotestBle(handle, commandRxStart, channel, txLength, txPayload)
                 errorVal = errorVal * 10
-                errorVal = errorVal + CSR_USB_Shell.CSR_TEDirect_USB_radiotestBle(handle, txFrequency0, testMode, txtestDataPattern, testDataLength)
+                errorVal = errorVal + CSR_USB_Shell.CSR_TEDirect_USB_radiotestBle(handle, commandStop, channel, txLength, txPayload)
                 errorVal = errorVal * 10
                 ' The packet count starts at 1 and is shown as returned by this call.
-                errorVal = errorVal + CSR_USB_Shell.CSR_TEDirect_USB_hqGetBleRxPktCount(handle, inter, bleRxPktCount)
+                errorVal = errorVal + CSR_USB_Shell.CSR_TEDirect_USB_hqGetBleRxPktCount(handle, countTimeout, bleRxPktCount)
                 errorVal = errorVal * 10
                 errorVal = errorVal + CSR_USB_Shell.CSR_TEDirect_USB_closeTestEngine(interfaceHandle)
 

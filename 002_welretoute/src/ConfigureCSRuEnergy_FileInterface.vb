@@ -91,29 +91,28 @@ Public Class ConfigureCSRuEnergy_FileInterface
     Private Sub Button_uEnergy_Query_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_uEnergy_Query.Click
         ' These start as empty arrays rather than Nothing, so the Length test below does not throw
         ' when nothing is put in them.
-        Dim tmpConnectionString() As String = {}
-        Dim tmpDescription() As String = {}
-        Dim statusCode As Int32
+        Dim tmpPorts() As String = {}
+        Dim tmpTransports() As String = {}
 
-        CSR_USB_Shell.UE_QueryDevice(tmpConnectionString, tmpDescription)
+        CSR_USB_Shell.UE_QueryDevice(tmpPorts, tmpTransports)
 
         Me.ComboBox_uEnergy_Transport.Items.Clear()
         Me.ComboBox_uEnergy_Transport.Text = ""
-        If tmpDescription.Length > 0 Then
-            If Not String.IsNullOrEmpty(tmpDescription(0)) Then
+        If tmpTransports.Length > 0 Then
+            If Not String.IsNullOrEmpty(tmpTransports(0)) Then
                 ' The combo Text is what gets passed to uetOpen and saved, so the first
-                ' description becomes the active interface.
-                Me.ComboBox_uEnergy_Transport.Items.AddRange(tmpDescription)
+                ' transport becomes the active interface.
+                Me.ComboBox_uEnergy_Transport.Items.AddRange(tmpTransports)
                 Me.ComboBox_uEnergy_Transport.Text = Me.ComboBox_uEnergy_Transport.Items(0)
             End If
-            MessageBox.Show(Me, "Found " & tmpDescription.Length.ToString & " CSR devices.", "LorroTro Automation Explorer")
+            MessageBox.Show(Me, "Found " & tmpTransports.Length.ToString & " CSR devices.", "LorroTro Automation Explorer")
         Else
-            MessageBox.Show(Me, "Found " & tmpDescription.Length.ToString & " CSR devices.", "LorroTro Automation Explorer")
+            MessageBox.Show(Me, "Found " & tmpTransports.Length.ToString & " CSR devices.", "LorroTro Automation Explorer")
         End If
     End Sub
 
     Private Sub Button_uenergy_Upload_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_uenergy_Upload.Click
-        Dim handle As IntPtr = 0
+        Dim handle As IntPtr = IntPtr.Zero
         Dim cacheLevel As Byte = 0
         Dim statusCode As Int32
 
@@ -138,7 +137,7 @@ Public Class ConfigureCSRuEnergy_FileInterface
         statusCode = CSR_USB_Shell.CSR_TEDirect_uEnergy_uetOpen(Me.ComboBox_uEnergy_Transport.Text, tmpCsKey, handle)
         Try
             ' A handle of 0 means the open failed, so no firmware is sent.
-            If handle <> 0 Then
+            If handle <> IntPtr.Zero Then
                 ' The cache combo is editable, so any text that is not a whole number from 0 to 255
                 ' makes Byte.Parse throw.
                 cacheLevel = Byte.Parse(Me.ComboBox_csCache.Text)
@@ -155,9 +154,7 @@ Public Class ConfigureCSRuEnergy_FileInterface
 
         Dim tmpCsKey As String
 
-        Dim handle As IntPtr = 0
-        ' should be set to the output buffer size
-        Dim outputSize As Int32 = 255
+        Dim handle As IntPtr = IntPtr.Zero
         Dim statusCode As Int32
         Dim ret As String = ""
         Dim testError As String = ""
@@ -169,16 +166,12 @@ Public Class ConfigureCSRuEnergy_FileInterface
         Dim returnedPackets As UInt16
 
         ' Tx
-        Dim channelTxRaw As UInt16
-        Dim channelTxKebab As UInt16
-        Dim channelTxKebabPower As UInt16
         Dim channel As Byte
-        Dim idleChannel As Byte
-        Dim txMode As Byte
+        Dim txLength As Byte
+        Dim txPayload As Byte
         ' Rx
-        Dim digitalGain As Int32
-        Dim expectedPackets As Int16
-        Dim returnedPacketsEDR As UInt16
+        Dim rssiAverage As Int16
+        Dim reserved As UInt16
 
         If (Me.ComboBox_uEnergy_Transport.Items.Count = 0) Or (Me.ComboBox_uEnergy_Transport.Text = "") Then
             MessageBox.Show(Me, "Error CSR uEnergy: Please select a CSR interface. Use Query to refresh the list of CSR devices.", "LorroTro Automation Explorer")
@@ -206,7 +199,7 @@ Public Class ConfigureCSRuEnergy_FileInterface
         ' Preset to 1 so that a failed open can be told apart and reported as 0 further down.
         returnedPackets = 1
 
-        If (handle <> 0) Then
+        If (handle <> IntPtr.Zero) Then
             '/* This block will showcase the API usage for test mode
             ' *signals */
 
@@ -225,19 +218,15 @@ Public Class ConfigureCSRuEnergy_FileInterface
 
             ' set the Tx and Rx params
             ' Tx
-            channelTxRaw = 0
-            channelTxKebab = 1
-            channelTxKebabPower = 2
             channel = 1
-            idleChannel = 37
-            txMode = 0
+            txLength = 37
+            txPayload = 0
             ' Rx
-            digitalGain = 1000
-            expectedPackets = 1
-            returnedPacketsEDR = 1
+            rssiAverage = 1
+            reserved = 1
 
             '/* start a continuous carrier wave */
-            statusCode = CSR_USB_Shell.CSR_TEDirect_uEnergy_uetRadTxStart(handle, channel, idleChannel, txMode, 10000)
+            statusCode = CSR_USB_Shell.CSR_TEDirect_uEnergy_uetRadTxStart(handle, channel, txLength, txPayload, 10000)
             ' Sequence is transmit, stop, receive on the same channel, read results, stop. Each
             ' step runs whatever the previous status was.
             ret = ret & ", " & statusCode.ToString
@@ -259,7 +248,7 @@ Public Class ConfigureCSRuEnergy_FileInterface
             testError = testError & vbCrLf & "RX Start: " & vbTab & vbTab & statusCode.ToString().PadLeft(statusWidth) & ": " & CSR_USB_Shell.UE_ReturnErrorMessage(statusCode)
 
             '/* retrieve and analyze */
-            statusCode = CSR_USB_Shell.CSR_TEDirect_uEnergy_uetRadRxGetResults(handle, returnedPackets, expectedPackets, returnedPacketsEDR)
+            statusCode = CSR_USB_Shell.CSR_TEDirect_uEnergy_uetRadRxGetResults(handle, returnedPackets, rssiAverage, reserved)
             ret = ret & ", " & statusCode.ToString
 
             testError = testError & vbCrLf & "RX Get Results: " & vbTab & statusCode.ToString().PadLeft(statusWidth) & ": " & CSR_USB_Shell.UE_ReturnErrorMessage(statusCode)
@@ -280,7 +269,7 @@ Public Class ConfigureCSRuEnergy_FileInterface
 
         ' Success is judged on the handle alone. Non-zero codes from later steps still show as
         ' "Successfully connected" and appear only in the report.
-        If handle <> 0 Then
+        If handle <> IntPtr.Zero Then
             MessageBox.Show(Me, "Successfully connected. Handle: " & handle.ToString() & vbCrLf & " Status Code: " & ret & vbCrLf & " Returned Packets: " & returnedPackets.ToString & vbCrLf & vbCrLf & testError, "LorroTro Automation Explorer")
         Else
             ' if handle = 0, than overrite returnedPackets to 0, bc we do not get a valid packet in this case
@@ -316,7 +305,7 @@ Public Class ConfigureCSRuEnergy_FileInterface
             TextBox_uEnergy_FirmwareFile.Text = ""
         End If
         ' The cache text must parse as Int32 here, or saving throws and the dialog stays open.
-        CSR_USB_Shell.UE_SaveConnectionString(Me.ComboBox_uEnergy_Transport.Text, Me.TextBox_uEnergy_CSKey.Text, Me.TextBox_uEnergy_FirmwareFile.Text, Int32.Parse(Me.ComboBox_csCache.Text.ToString()))
+        CSR_USB_Shell.UE_SaveConnectionString(Me.ComboBox_uEnergy_Transport.Text, Me.TextBox_uEnergy_CSKey.Text, Me.TextBox_uEnergy_FirmwareFile.Text, Int32.Parse(Me.ComboBox_csCache.Text))
         Me.Close()
     End Sub
 End Class

@@ -167,11 +167,7 @@ Public Class cHciCommandHelper
 
       'If the command is an HCI command check if it contains advanced flags. If it does replace them with their respective values.
       If DoesItContainFlags(rCommand.sCommandInHexStr) Then
-        Dim sCommandInHexStr_Processed As String
-        sCommandInHexStr_Processed = _
-         ReplaceKnownCommandFlags(rCommand.sCommandName, rCommand.sCommandInHexStr)
-
-        rCommand.sCommandInHexStr = sCommandInHexStr_Processed
+        rCommand.sCommandInHexStr = ReplaceKnownCommandFlags(rCommand.sCommandName, rCommand.sCommandInHexStr)
 
       End If
 
@@ -784,9 +780,7 @@ Public Class cHciCommandHelper
           resultstr = "[Empty]"
         Else
           'Return result
-          Dim lendnInbig() As Byte = Me.LittleEndianToBigEndian(RecieveByteArray)
-          'Return result
-          resultstr = BitConverter.ToString(lendnInbig, 0, lenOfResp)
+          resultstr = BitConverter.ToString(Me.LittleEndianToBigEndian(RecieveByteArray), 0, lenOfResp)
         End If
 
         sDebugModeLastReceived = resultstr
@@ -915,8 +909,7 @@ Public Class cHciCommandHelper
 
     ChDir(gsEdrErrorLogPath)
     Try
-      Dim nowTimeAsDateTime As DateTime = DateTime.Now
-      Dim nowTimeAsString = String.Format("{0:yyyyMMMdd,HH:mm:ss}", nowTimeAsDateTime)
+      Dim nowTimeAsString = String.Format("{0:yyyyMMMdd,HH:mm:ss}", DateTime.Now)
       Dim fileName As String = "LorroTro.BluetoothRFTestSolution.System.Log"
       Dim logFile As StreamWriter
       logFile = File.AppendText(fileName)
