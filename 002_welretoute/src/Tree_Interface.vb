@@ -89,11 +89,11 @@ Public Module Tree_Interface
     Private Function buildInterfaceTree_UpdateMissingInterfaces() As Boolean
         Dim newTree As TreeItem = generateDefaultInterfaceTree()
         Dim currentInterfaceSelection As UInteger
-        Dim bits64 As UInteger
+        Dim allInterfacesMask As UInteger
         ' VB evaluates ^ before -, so this is 2^n - 1, a mask with one bit per name in
         ' InterfaceNameList. With 11 names it is 2047; a file lacking only "Manual" and "Skip
         ' Command" sums to 511 below.
-        bits64 = CUInt(2 ^ cOUT_Command_Definition_Dialog.InterfaceNameList.Length - 1)
+        allInterfacesMask = CUInt(2 ^ cOUT_Command_Definition_Dialog.InterfaceNameList.Length - 1)
         currentInterfaceSelection = 0
 
         Dim thisInterface As cInterface
@@ -139,7 +139,7 @@ Public Module Tree_Interface
 
         ' A full mask with a different list length means the names match but the count does not.
         ' The Else branch then drops everything loaded and rebuilds defaults.
-        If currentInterfaceSelection <> bits64 Then
+        If currentInterfaceSelection <> allInterfacesMask Then
             'append an interface and slip command - adequate also.
             'set the missing list item interace to the default one just created (idx)
             For listIndex = 0 To cOUT_Command_Definition_Dialog.InterfaceNameList.Length - 1
@@ -516,18 +516,18 @@ Public Module Tree_Interface
     End Sub
 
     ''' <summary>
-    ''' targetDirectory is used as the full file path, not a folder. This overload does not create
+    ''' fileLocation is the full file path, not a folder. This overload does not create
     ''' missing folders and does not set VersionKey.
     ''' </summary>
-    Public Sub saveInterfaceTreeToFile(ByVal targetDirectory As String)
+    Public Sub saveInterfaceTreeToFile(ByVal fileLocation As String)
 
         ' OpenOrCreate does not truncate, so the old file is deleted first. Otherwise a shorter
         ' XML would leave trailing bytes from the previous file.
-        If System.IO.File.Exists(targetDirectory) Then System.IO.File.Delete(targetDirectory)
+        If System.IO.File.Exists(fileLocation) Then System.IO.File.Delete(fileLocation)
 
         Dim serializer_Tree As New XmlSerializer(GetType(TreeItem), New System.Type() {GetType(cStep)})
 
-        Dim stream_Tree As New System.IO.FileStream(targetDirectory, IO.FileMode.OpenOrCreate)
+        Dim stream_Tree As New System.IO.FileStream(fileLocation, IO.FileMode.OpenOrCreate)
         serializer_Tree.Serialize(stream_Tree, tree)
         stream_Tree.Close()
     End Sub
@@ -613,8 +613,8 @@ Public Module Tree_Interface
     ''' with convertHardwareInterfaceFriendlyName_to_Enum and
     ''' convertEnumInterfaceName_to_HardwareInterfaceFriendlyName. An unknown name throws.
     ''' </summary>
-    Public Function convertHardwareInterfaceFriendlyName_to_EnumInterfaceName(ByVal inCommand As String) As String
-        Select Case inCommand
+    Public Function convertHardwareInterfaceFriendlyName_to_EnumInterfaceName(ByVal interfaceName As String) As String
+        Select Case interfaceName
             Case "USB"
                 Return CONTROL_HARDWARE.HW_USB.ToString("G")
             Case "Serial - HCI"
@@ -640,11 +640,11 @@ Public Module Tree_Interface
             Case "Skip Command"
                 Return CONTROL_HARDWARE.HW_SkipCommand.ToString("G")
             Case Else
-                Throw New Exception("No handler for case: " & inCommand)
+                Throw New Exception("No handler for case: " & interfaceName)
         End Select
     End Function
-    Public Function convertHardwareInterfaceFriendlyName_to_Enum(ByVal inCommand As String) As CONTROL_HARDWARE
-        Select Case inCommand
+    Public Function convertHardwareInterfaceFriendlyName_to_Enum(ByVal interfaceName As String) As CONTROL_HARDWARE
+        Select Case interfaceName
             Case "USB"
                 Return CONTROL_HARDWARE.HW_USB
             Case "Serial - HCI"
@@ -670,7 +670,7 @@ Public Module Tree_Interface
             Case "Skip Command"
                 Return CONTROL_HARDWARE.HW_SkipCommand
             Case Else
-                Throw New Exception("No handler for case: " & inCommand)
+                Throw New Exception("No handler for case: " & interfaceName)
         End Select
     End Function
 
@@ -679,18 +679,18 @@ Public Module Tree_Interface
     ''' Enum.Parse is case-sensitive here and also accepts numeric strings. A number with no
     ''' matching member reaches Case Else.
     ''' </summary>
-    Public Function convertEnumInterfaceName_to_HardwareInterfaceFriendlyName(ByVal inCommand As String) As String
+    Public Function convertEnumInterfaceName_to_HardwareInterfaceFriendlyName(ByVal interfaceName As String) As String
         Try
-            Select Case inCommand
+            Select Case interfaceName
                 Case "USB", "Serial - HCI", "Serial - Two-Wire", "BTCLI", _
                      "ADB", "CSR - USB", "CSR - SPI", "CSR - uEnergy", "SSH", _
                      "Manual", "USE PS", "Skip Command"
                     'These select cases should just pass their values back to the calling routine.
-                    Return inCommand
+                    Return interfaceName
 
                 Case Else
 
-                    Select Case CType([Enum].Parse(GetType(CONTROL_HARDWARE), inCommand), CONTROL_HARDWARE)
+                    Select Case CType([Enum].Parse(GetType(CONTROL_HARDWARE), interfaceName), CONTROL_HARDWARE)
                         Case CONTROL_HARDWARE.HW_USB
                             Return "USB"
                         Case CONTROL_HARDWARE.HW_RS232
@@ -716,13 +716,13 @@ Public Module Tree_Interface
                         Case CONTROL_HARDWARE.HW_SkipCommand
                             Return "Skip Command"
                         Case Else
-                            Throw New Exception("No handler for case: " & inCommand)
+                            Throw New Exception("No handler for case: " & interfaceName)
                     End Select
             End Select
         Catch ex As Exception
             ' Every failure, including an unknown name, surfaces as a plain Exception. The
             ' original exception appears only in the message text.
-            Throw New Exception("Exception parsing the incoming Control Hardware interface: " + inCommand + vbCrLf + ex.ToString)
+            Throw New Exception("Exception parsing the incoming Control Hardware interface: " + interfaceName + vbCrLf + ex.ToString)
         End Try
     End Function
 End Module

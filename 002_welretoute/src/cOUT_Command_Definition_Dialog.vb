@@ -169,7 +169,7 @@ Partial Public Class cOUT_Command_Definition_Dialog
    Private Sub DataGridView_1Interface_CellContentClick(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles DataGridView_1Interface.CellContentClick
        Try
            If e.ColumnIndex = DataGridView_1Interface.Columns.Item("Configure").Index And e.RowIndex > -1 Then
-               Dim interfaceName As String = CStr(DataGridView_1Interface.Rows(e.RowIndex).Cells(0).Value)
+               Dim interfaceName As String = CStr(DataGridView_1Interface.Rows(e.RowIndex).Cells(DataGridView_1Interface_Index_Name).Value)
                If interfaceName.Equals(HW_CSRUSB) Then
                    Dim dialog As New ConfigureCSRUSBFileInterface()
                    dialog.ShowDialog()
@@ -204,28 +204,28 @@ Partial Public Class cOUT_Command_Definition_Dialog
 
 #Region "Table Fill and Row Selection Functions"
 
-   Private Sub fillDataGridView1FromInterfaceList(ByVal inProtocolList() As cInterface)
+   Private Sub fillDataGridView1FromInterfaceList(ByVal inInterfaceList() As cInterface)
        ' The flag stays False while rows are cleared and added, so the SelectionChanged events
        ' raised by the fill are ignored.
        DataGridView_1Interface_Initialized = False
        DataGridView_1Interface.Rows.Clear()
-       For i As Integer = 0 To inProtocolList.Length - 1
+       For i As Integer = 0 To inInterfaceList.Length - 1
            ' Manual and Skip Command never get a row. Other code indexes interfaceList by grid
            ' row number, so the two only line up while those entries come after every shown
            ' interface.
-           If Not (inProtocolList(i).sName.Equals(HW_SkipCommand) Or inProtocolList(i).sName.Equals(HW_Manual)) Then
-               Dim index As Integer = DataGridView_1Interface.Rows.Add(inProtocolList(i).sName)
-               If inProtocolList(i).sName.Equals(HW_BTCLI) Or inProtocolList(i).sName.Equals(HW_ADB) Or _
-                     inProtocolList(i).sName.Equals(HW_CSRUSB) Or inProtocolList(i).sName.Equals(HW_CSRSPI) Or _
-                     inProtocolList(i).sName.Equals(HW_CSRuEnergy) Or inProtocolList(i).sName.Equals(HW_SSH) Then
+           If Not (inInterfaceList(i).sName.Equals(HW_SkipCommand) Or inInterfaceList(i).sName.Equals(HW_Manual)) Then
+               Dim index As Integer = DataGridView_1Interface.Rows.Add(inInterfaceList(i).sName)
+               If inInterfaceList(i).sName.Equals(HW_BTCLI) Or inInterfaceList(i).sName.Equals(HW_ADB) Or _
+                     inInterfaceList(i).sName.Equals(HW_CSRUSB) Or inInterfaceList(i).sName.Equals(HW_CSRSPI) Or _
+                     inInterfaceList(i).sName.Equals(HW_CSRuEnergy) Or inInterfaceList(i).sName.Equals(HW_SSH) Then
 
                    Dim cellView As New DataGridViewButtonCell()
                    cellView.Value = "Edit"
                    cellView.ToolTipText = "Configuration"
                    ' The tag holds the interface name. CellContentClick reads it back to choose
                    ' the configuration file.
-                   cellView.Tag = DataGridView_1Interface.Rows(index).Cells(0).Value
-                   DataGridView_1Interface.Rows(index).Cells(1) = cellView
+                   cellView.Tag = DataGridView_1Interface.Rows(index).Cells(DataGridView_1Interface_Index_Name).Value
+                   DataGridView_1Interface.Rows(index).Cells(DataGridView_1Interface_Index_Config) = cellView
                End If
 
            End If
@@ -240,18 +240,18 @@ Partial Public Class cOUT_Command_Definition_Dialog
        DataGridView_2Command_Initialized = False
        Me.DataGridView_2Command.Rows.Clear()
 
-       Dim iProtocolIndex As Integer
+       Dim iRow As Integer
        For Each command As cCommand In inCommandList
-           iProtocolIndex = DataGridView_2Command.Rows.Add(command.sName)
+           iRow = DataGridView_2Command.Rows.Add(command.sName)
            ' The status codes are 0 not run, 1 passed and 2 failed, matching what
            ' performCommandStep stores. Any other value leaves the cell at its default.
            Select Case command.iStatus
                Case 0
-                   DataGridView_2Command.Rows(iProtocolIndex).Cells(1).Value = My.Resources.Button_Empty
+                   DataGridView_2Command.Rows(iRow).Cells(DataGridView_2Command_Index_Status).Value = My.Resources.Button_Empty
                Case 1
-                   DataGridView_2Command.Rows(iProtocolIndex).Cells(1).Value = My.Resources.Button_Green
+                   DataGridView_2Command.Rows(iRow).Cells(DataGridView_2Command_Index_Status).Value = My.Resources.Button_Green
                Case 2
-                   DataGridView_2Command.Rows(iProtocolIndex).Cells(1).Value = My.Resources.Button_Red
+                   DataGridView_2Command.Rows(iRow).Cells(DataGridView_2Command_Index_Status).Value = My.Resources.Button_Red
            End Select
        Next
        Me.DataGridView_2Command.CurrentCell = Me.DataGridView_2Command.Rows(DataGridView_2Command_Index_Name).Cells(DataGridView_2Command_Index_Name)
@@ -363,7 +363,7 @@ Partial Public Class cOUT_Command_Definition_Dialog
    Private Sub performCommand(ByVal iInterface As Integer, ByVal iCommand As Integer)
        ' The icon is cleared first, so a command that has no steps shows empty rather than its
        ' previous result.
-       DataGridView_2Command.Rows(iCommand).Cells(1).Value = My.Resources.Button_Empty
+       DataGridView_2Command.Rows(iCommand).Cells(DataGridView_2Command_Index_Status).Value = My.Resources.Button_Empty
 
        Dim stepVerdict As SimpleVerdict = SimpleVerdict.EMPTY
        Dim commandVerdict As SimpleVerdict = SimpleVerdict.EMPTY
@@ -380,9 +380,9 @@ Partial Public Class cOUT_Command_Definition_Dialog
            End If
        Next
        If commandVerdict = SimpleVerdict.PASS Then
-           DataGridView_2Command.Rows(iCommand).Cells(1).Value = My.Resources.Button_Green
+           DataGridView_2Command.Rows(iCommand).Cells(DataGridView_2Command_Index_Status).Value = My.Resources.Button_Green
        ElseIf commandVerdict = SimpleVerdict.FAIL Then
-           DataGridView_2Command.Rows(iCommand).Cells(1).Value = My.Resources.Button_Red
+           DataGridView_2Command.Rows(iCommand).Cells(DataGridView_2Command_Index_Status).Value = My.Resources.Button_Red
        End If
    End Sub
 
@@ -413,7 +413,7 @@ Partial Public Class cOUT_Command_Definition_Dialog
        End If
        outCommand.sResultStringInHex = "0x0000" 'Set default result.
        ' The hardware is chosen by the interface name in the grid row, not by the tree entry.
-       outCommand.eControlHardware = convertHardwareInterfaceFriendlyName_to_Enum(CStr(DataGridView_1Interface.Rows(iInterface).Cells(0).Value))
+       outCommand.eControlHardware = convertHardwareInterfaceFriendlyName_to_Enum(CStr(DataGridView_1Interface.Rows(iInterface).Cells(DataGridView_1Interface_Index_Name).Value))
        If outCommand.eControlHardware = CONTROL_HARDWARE.HW_TwoWire Then
        End If
        Dim result As String = "Success"
@@ -440,8 +440,7 @@ Partial Public Class cOUT_Command_Definition_Dialog
                Log2TextBox(ex.ToString)
                ' The message is rethrown as OUTException with <STEP> replaced by the 1-based step
                ' number, so the outer handler logs it and marks the step FAIL.
-               Dim exMsg As String = ex.Message.Replace("<STEP>", CStr(iStep + 1))
-               Throw New OUTException(exMsg)
+               Throw New OUTException(ex.Message.Replace("<STEP>", CStr(iStep + 1)))
            End Try
        Catch ex As OUTException
            Log2TextBox(ex.Message)
@@ -511,12 +510,12 @@ Partial Public Class cOUT_Command_Definition_Dialog
    Private Sub TextBox_Send_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox_Send.TextChanged
        Try
            If TextBox_Send.Text.Length = 0 Then
-               If Not CType(DataGridView_3Step.Rows(iStepTableIndex).Cells(1).Value, Bitmap).Equals(My.Resources.Button_Empty) Then
-                   DataGridView_3Step.Rows(iStepTableIndex).Cells(1).Value = My.Resources.Empty
+               If Not CType(DataGridView_3Step.Rows(iStepTableIndex).Cells(DataGridView_3Step_Index_Send).Value, Bitmap).Equals(My.Resources.Button_Empty) Then
+                   DataGridView_3Step.Rows(iStepTableIndex).Cells(DataGridView_3Step_Index_Send).Value = My.Resources.Empty
                End If
            Else
-               If Not CType(DataGridView_3Step.Rows(iStepTableIndex).Cells(1).Value, Bitmap).Equals(My.Resources.Button_Green) Then
-                   DataGridView_3Step.Rows(iStepTableIndex).Cells(1).Value = My.Resources.Button_Green
+               If Not CType(DataGridView_3Step.Rows(iStepTableIndex).Cells(DataGridView_3Step_Index_Send).Value, Bitmap).Equals(My.Resources.Button_Green) Then
+                   DataGridView_3Step.Rows(iStepTableIndex).Cells(DataGridView_3Step_Index_Send).Value = My.Resources.Button_Green
                End If
            End If
            ' This marks the edit as pending, so the next selection change or save writes the box
@@ -530,12 +529,12 @@ Partial Public Class cOUT_Command_Definition_Dialog
    Private Sub TextBox_Receive_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox_Receive.TextChanged
        Try
            If TextBox_Receive.Text.Length = 0 Then
-               If Not CType(DataGridView_3Step.Rows(iStepTableIndex).Cells(2).Value, Bitmap).Equals(My.Resources.Button_Empty) Then
-                   DataGridView_3Step.Rows(iStepTableIndex).Cells(2).Value = My.Resources.Empty
+               If Not CType(DataGridView_3Step.Rows(iStepTableIndex).Cells(DataGridView_3Step_Index_Receive).Value, Bitmap).Equals(My.Resources.Button_Empty) Then
+                   DataGridView_3Step.Rows(iStepTableIndex).Cells(DataGridView_3Step_Index_Receive).Value = My.Resources.Empty
                End If
            Else
-               If Not CType(DataGridView_3Step.Rows(iStepTableIndex).Cells(2).Value, Bitmap).Equals(My.Resources.Button_Green) Then
-                   DataGridView_3Step.Rows(iStepTableIndex).Cells(2).Value = My.Resources.Button_Green
+               If Not CType(DataGridView_3Step.Rows(iStepTableIndex).Cells(DataGridView_3Step_Index_Receive).Value, Bitmap).Equals(My.Resources.Button_Green) Then
+                   DataGridView_3Step.Rows(iStepTableIndex).Cells(DataGridView_3Step_Index_Receive).Value = My.Resources.Button_Green
                End If
            End If
            bCommandSaved = False
@@ -580,7 +579,7 @@ Partial Public Class cOUT_Command_Definition_Dialog
 
    Private Sub Button_InsertResult_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_InsertResult.Click
        Try
-           Select Case CStr(DataGridView_1Interface.Rows(DataGridView_1Interface.SelectedRows(0).Index).Cells(0).Value)
+           Select Case CStr(DataGridView_1Interface.Rows(DataGridView_1Interface.SelectedRows(0).Index).Cells(DataGridView_1Interface_Index_Name).Value)
 
                ' ADB gets the L form of the result placeholder. Every other interface gets the B
                ' form.
@@ -625,11 +624,11 @@ Partial Public Class cOUT_Command_Definition_Dialog
                iInterface = DataGridView_1Interface.CurrentRow.Index
                iInterfaceTableIndex = iInterface
 
-               sInterfaceString = DataGridView_1Interface.Rows(iInterface).Cells(0).Value.ToString
+               sInterfaceString = DataGridView_1Interface.Rows(iInterface).Cells(DataGridView_1Interface_Index_Name).Value.ToString
 
                ' Steps cannot be added or deleted for USB and Serial - HCI.
-               If Not (DataGridView_1Interface.SelectedRows(0).Cells(0).Value.ToString.Equals(HW_USB) Or _
-                       DataGridView_1Interface.SelectedRows(0).Cells(0).Value.ToString.Equals(HW_RS232)) Then
+               If Not (DataGridView_1Interface.SelectedRows(0).Cells(DataGridView_1Interface_Index_Name).Value.ToString.Equals(HW_USB) Or _
+                       DataGridView_1Interface.SelectedRows(0).Cells(DataGridView_1Interface_Index_Name).Value.ToString.Equals(HW_RS232)) Then
                    Me.Button_Row_Add.Enabled = True
                    Me.Button_Row_Delete.Enabled = True
                Else
@@ -659,7 +658,7 @@ Partial Public Class cOUT_Command_Definition_Dialog
                iInterfaceIndex = Tree_Interface.tree.selectTree_InterfaceIndex(sInterfaceString)
                commandInterface = Tree_Interface.tree.interfaceList(iInterfaceIndex)
                command = commandInterface.selectInterfaceCommand(sCommandString)
-               Dim cellRectangle As Rectangle = DataGridView_2Command.GetCellDisplayRectangle(1, DataGridView_2Command.SelectedRows(0).Index, True)
+               Dim cellRectangle As Rectangle = DataGridView_2Command.GetCellDisplayRectangle(DataGridView_2Command_Index_Status, DataGridView_2Command.SelectedRows(0).Index, True)
                ' A cell that is not displayed gives an empty rectangle. In that case the Test
                ' button stays where it was rather than moving to the top left.
                If cellRectangle.X <> 0 And cellRectangle.Y <> 0 Then

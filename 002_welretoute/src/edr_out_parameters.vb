@@ -308,17 +308,17 @@ Imports System.Xml.Serialization
         If tempOUT Is Nothing Then
             Return False
         End If
-        Dim ASCII As System.Text.Encoding
+        Dim latin1 As System.Text.Encoding
         ' The byte arrays are compared as decoded text. Latin-1 gives each byte its own
         ' character, so only equal arrays decode to the same string.
-        ASCII = System.Text.Encoding.GetEncoding(28591)
+        latin1 = System.Text.Encoding.GetEncoding(28591)
         'Comparison of Master BD Address
-        If ASCII.GetString(Me.MasterBdAddress).Equals(ASCII.GetString(tempOUT.MasterBdAddress)) = False Then
+        If latin1.GetString(Me.MasterBdAddress).Equals(latin1.GetString(tempOUT.MasterBdAddress)) = False Then
             Return False
         End If
 
         'Comparison of Out BD Address
-        If ASCII.GetString(Me.OutBdAddress).Equals(ASCII.GetString(tempOUT.OutBdAddress)) = False Then
+        If latin1.GetString(Me.OutBdAddress).Equals(latin1.GetString(tempOUT.OutBdAddress)) = False Then
             Return False
         End If
 
