@@ -1216,7 +1216,6 @@ skip1:
         Dim i As Integer
         Dim diff_positions() As Integer = {0}
         Dim counter As Integer = 0
-        Dim diff_count As Integer = 0
 
         counter = 0
         For i = 0 To Bin1.Length - 1 Step 1
@@ -1237,8 +1236,6 @@ skip1:
                     counter = counter + 1
 
                 End If
-
-                diff_count = diff_count + 1
 
             End If
         Next
